@@ -1,0 +1,12 @@
+Friend Class ColorDlg
+	Inherits System.Windows.Forms.Form
+	
+	''' <summary>
+	''' Hiding keeps the form and the ColorList selection for the caller to read.
+	''' </summary>
+	Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
+		Me.Hide()
+	End Sub
+	Private Sub ColorDlg_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+	End Sub
+End Class
