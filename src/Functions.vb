@@ -253,7 +253,7 @@ QueryValueExError:
         ' See if a terminating null exists
         If Len(vValue) <> 0 Then
             ' Only one trailing null is removed. For example, "abc" & Chr(0) becomes "abc".
-            If Right(vValue, 1) = Chr$(0) Then
+            If Right(vValue, 1) = Chr(0) Then
                 vValue = Left(vValue, Len(vValue) - 1)
             End If
         End If

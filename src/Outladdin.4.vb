@@ -5,10 +5,6 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
 Partial Public Class Outladdin
 	
 #Region "Windows Function Declarations"
-	'NT-Version abfragen
-   Private Declare Function GetVersionEx Lib "kernel32"  Alias "GetVersionExA"(ByRef lpVersionInformation As OSVERSIONINFO) As Integer
-	'temp directory abfragen:
-   Private Declare Function GetTempPathA Lib "kernel32"(ByVal intBuf As Integer, ByVal TempPath As String) As Integer
 #End Region
 	
 	
