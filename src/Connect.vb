@@ -160,16 +160,16 @@ As IPictureDisp
     ' Ids without a case here, such as the group, return Nothing.
     Select Case (Control.Id)
         Case "ButtonCfg"
-            Dim bitmap As Bitmap = New Bitmap(applicationPath + "\Config.png")
+            Dim bitmap As Bitmap = New Bitmap(System.IO.Path.Combine(applicationPath, "Config.png"))
             GetImage = PictureDispConverter.ToIPictureDisp(bitmap)
         Case "ButtonSearch"
-            Dim bitmap As Bitmap = New Bitmap(applicationPath + "\ObsalinSearch.png")
+            Dim bitmap As Bitmap = New Bitmap(System.IO.Path.Combine(applicationPath, "ObsalinSearch.png"))
             GetImage = PictureDispConverter.ToIPictureDisp(bitmap)
         Case "ButtonTransfer"
-            Dim bitmap As Bitmap = New Bitmap(applicationPath + "\ObsalinArchive.png")
+            Dim bitmap As Bitmap = New Bitmap(System.IO.Path.Combine(applicationPath, "ObsalinArchive.png"))
             GetImage = PictureDispConverter.ToIPictureDisp(bitmap)
         Case "ButtonAutoTransfer"
-            Dim bitmap As Bitmap = New Bitmap(applicationPath + "\ObsalinAutoArchive.png")
+            Dim bitmap As Bitmap = New Bitmap(System.IO.Path.Combine(applicationPath, "ObsalinAutoArchive.png"))
             GetImage = PictureDispConverter.ToIPictureDisp(bitmap)
     End Select
 End Function

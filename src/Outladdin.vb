@@ -81,8 +81,10 @@ Partial Public Class Outladdin
 
         ' The settings and the configuration form's fields must be loaded here, because the
         ' AutoSave handler reads its checkboxes and texts without opening the form.
-        ReadIni()
+        ' The form's fields come first, so that ReadIni's INI defaults fill the targets that the
+        ' registry leaves empty.
         ConfigFrm.ConfigFrm_Load(Me, System.EventArgs.Empty)
+        ReadIni()
 
         strAddinLocation = GetKeyValueEx(&H80000000, "CLSID\{C7C749D6-3514-4FF2-9B4C-15A3B6D7DB27}\InprocServer32", "CodeBase").ToString
         If UCase(Left(strAddinLocation, 8)) = "FILE:///" Then strAddinLocation = Mid(strAddinLocation, 9)
@@ -91,7 +93,7 @@ Partial Public Class Outladdin
         SetKeyValue(HKEY_CURRENT_USER, "SOFTWARE\OBSALIN Digital\Versions", "Microsoft Outlook Add-In (JalneTo.dll)", objVer.FileVersion & " @ " & strAddinLocation, REG_SZ)
 
         'für dll_ondemand die folgenden beiden Zeilen auskommentieren
-        If GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "Debug").ToString = "1" Then
+        If CStr(GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "Debug")) = "1" Then
             ' GetTempPath returns the folder with a trailing separator, so the file name can be
             ' appended directly.
             Dim directory = System.IO.Path.GetTempPath()

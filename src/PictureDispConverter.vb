@@ -8,10 +8,10 @@ Imports stdole
 Public Class PictureDispConverter
     Implements IPictureDisp
 
-    Private ReadOnly image As Bitmap
+    Private ReadOnly image As Image
 
     Private Sub New(ByVal image As Image)
-        Me.image = New Bitmap(image)
+        Me.image = image
     End Sub
 
     Public Shared Function ToIPictureDisp(ByVal image As Image) As IPictureDisp
@@ -20,7 +20,7 @@ Public Class PictureDispConverter
 
     Public ReadOnly Property Handle As Integer Implements IPictureDisp.Handle
         Get
-            Return image.GetHbitmap().ToInt32()
+            Return CType(image, Bitmap).GetHbitmap().ToInt32()
         End Get
     End Property
 

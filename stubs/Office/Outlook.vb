@@ -220,6 +220,13 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
+        ''' <summary>The mail's file, for the host.</summary>
+        Public ReadOnly Property FilePath As String
+            Get
+                Return file
+            End Get
+        End Property
+
         ''' <summary>Unique per mail: the hex of its file's path.</summary>
         Public ReadOnly Property EntryID As String
             Get
@@ -276,17 +283,17 @@ Namespace Microsoft.Office.Interop.Outlook
             System.IO.File.Delete(file)
         End Sub
 
-        ''' <summary>Moves the mail's file into the folder; attachments are taken along.</summary>
+        ''' <summary>Moves the mail's file into the folder; copies of its attachments go along.</summary>
         Public Function Move(ByVal DestFldr As MAPIFolder) As MailItem
             Dim dir = Path.GetDirectoryName(file)
-            For i = 0 To attachmentPaths.Count - 1
-                Dim source = Path.Combine(dir, attachmentPaths(i))
-                attachmentPaths(i) = Path.GetFileName(source)
-                System.IO.File.Copy(source, Path.Combine(DestFldr.FolderPath, attachmentPaths(i)), True)
+            For Each a In attachmentPaths
+                Dim target = Path.Combine(DestFldr.FolderPath, a)
+                Directory.CreateDirectory(Path.GetDirectoryName(target))
+                System.IO.File.Copy(Path.Combine(dir, a), target, True)
             Next
-            Dim target = Path.Combine(DestFldr.FolderPath, Path.GetFileName(file))
+            Dim moved = Path.Combine(DestFldr.FolderPath, Path.GetFileName(file))
             System.IO.File.Delete(file)
-            file = target
+            file = moved
             Save()
             Return Me
         End Function
