@@ -531,7 +531,7 @@ SetKeyError:
         ' With On Error Resume Next, a failing statement is skipped and the function carries on
         ' with the next one. The AutoSend check runs only when bAutoSaveBtnClicked is False.
         If bAutoSaveBtnClicked = False Then
-            result = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ObsalinOutl", "Autosend")
+            result = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "Autosend")
             ' An HKCU value overrides the machine value. Only "1", "j" and "J" let the function go
             ' on. Any other value returns "" before ActiveUser is read.
             If result <> "" Then
@@ -541,7 +541,7 @@ SetKeyError:
                     Exit Function
                 End If
             Else
-                result = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ObsalinOutl", "Autosend")
+                result = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "Autosend")
                 ' The machine setting is read through the explicit Wow6432Node path. If the value
                 ' is missing here too, it is not "1", "j" or "J", so the function returns "".
                 If result <> "1" And result <> "j" And result <> "J" Then
@@ -554,9 +554,9 @@ SetKeyError:
 
         'Own registration status
 
-        result = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ObsalinOutl", "Ownreg")
+        result = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "Ownreg")
         If result <> "" Then
-            If bDebugMode Then dfile.WriteLine("HKCU\Software\OBSALIN Digital\ObsalinOutl\Ownreg" + result)
+            If bDebugMode Then dfile.WriteLine("HKCU\Software\OBSALIN Digital\ELOoutl\Ownreg" + result)
             ' "0", "n" or "N" turn own registration off. Any other text, or no value in either
             ' hive, sets OwnReg to 1.
             If result = "0" Or result = "n" Or result = "N" Then
@@ -566,7 +566,7 @@ SetKeyError:
                 OwnReg = 1
             End If
         Else
-            result = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ObsalinOutl", "Ownreg")
+            result = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "Ownreg")
             If result = "0" Or result = "n" Or result = "N" Then
                 If bDebugMode Then dfile.WriteLine("Ownreg=0" + result)
                 OwnReg = 0
@@ -605,7 +605,7 @@ SetKeyError:
         ' be converted to Short leaves this 1 in place, and the Exit Function after it still runs.
         OutlMode = 1
 
-        result = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ObsalinOutl", "OutlMode")
+        result = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "OutlMode")
         If result <> "" Then
             If result = "0" Then
                 OutlMode = 1
@@ -617,9 +617,9 @@ SetKeyError:
             OutlMode = result
             Exit Function
         End If
-        'OutlMode 0 is never used, 0 maps to 1
-        result = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ObsalinOutl", "OutlMode")
-        If result = "0" Then
+        'OutlMode 0 is never used, 0 and no value map to 1
+        result = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "OutlMode")
+        If result = "0" Or result = "" Then
             OutlMode = 1
         Else
             OutlMode = result

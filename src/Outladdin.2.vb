@@ -92,7 +92,7 @@ Partial Public Class Outladdin
         ' QueryDest is read per user (HKEY_CURRENT_USER) first. Only an empty per-user value falls
         ' back to the machine-wide 32-bit key. "0", "n" and "N" turn the destination dialog off;
         ' any other value, including an empty machine-wide one, turns it on.
-        sValue = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ObsalinOutl", "QueryDest").ToString()
+        sValue = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "QueryDest").ToString()
         If sValue <> "" Then
             If sValue = "0" Or sValue = "n" Or sValue = "N" Then
                 If bDebugMode = True Then dfile.WriteLine("CU QueryReg=FALSE")
@@ -101,7 +101,7 @@ Partial Public Class Outladdin
                 QueryReg = True
             End If
         Else
-            sValue = GetKeyValueEx(&H80000002, "Software\WoW6432Node\OBSALIN Digital\ObsalinOutl", "QueryDest").ToString()
+            sValue = GetKeyValueEx(&H80000002, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "QueryDest").ToString()
             If sValue = "0" Or sValue = "n" Or sValue = "N" Then
                 If bDebugMode = True Then dfile.WriteLine("LM QueryReg=FALSE")
                 QueryReg = False
@@ -153,7 +153,7 @@ Partial Public Class Outladdin
             sValue = ""
             ' Same lookup order as QueryDest: a per-user value wins, and the machine-wide key is
             ' read only when the per-user value is empty.
-            sValue = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ObsalinOutl", "OutlMode").ToString()
+            sValue = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "OutlMode").ToString()
             If sValue <> "" Then
                 If sValue = "0" Then
                     If bDebugMode = True Then dfile.WriteLine("OutlMode from Registry -> No entry -> OutlMode=1")
@@ -166,7 +166,7 @@ Partial Public Class Outladdin
                     If bDebugMode = True Then dfile.WriteLine("OutlMode from Registry=" & CStr(OutlMode))
                 End If
             Else
-                sValue = GetKeyValueEx(&H80000002, "Software\WoW6432Node\OBSALIN Digital\ObsalinOutl", "OutlMode").ToString()
+                sValue = GetKeyValueEx(&H80000002, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "OutlMode").ToString()
                 If sValue = "0" Then
                     If bDebugMode = True Then dfile.WriteLine("OutlMode from Registry -> No entry -> OutlMode=1")
                     OutlMode = 1

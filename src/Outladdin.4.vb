@@ -12,7 +12,7 @@ Partial Public Class Outladdin
 	'objects
 	#Region "Outlook-Object Event Handlers"
 	'Outlook_ItemSend
-   Private Sub objOutlook_ItemSend(ByVal Item As Object, ByRef Cancel As Boolean)
+   Private Sub objOutlook_ItemSend(ByVal Item As Object, ByRef Cancel As Boolean) Handles objOutlook.ItemSend
       ' Explorer and namespace are fetched on each send because Selection, GetDefaultFolder and
       ' CurrentUser are used further down.
       objExpl = objOutlook.ActiveExplorer()

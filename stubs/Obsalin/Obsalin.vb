@@ -227,8 +227,10 @@ Public Module ObsalinClient
             tree.ExpandAll()
             Dim start = If(startId > 0, startId, SelectedId)
             tree.SelectedNode = If(nodes.ContainsKey(start), nodes(start), tree.Nodes(0))
-            If form.ShowDialog() <> DialogResult.OK OrElse tree.SelectedNode Is Nothing Then Return 0
-            Return CInt(tree.SelectedNode.Tag)
+            ' The choice is taken at the click: closing the window moves the tree's selection.
+            Dim chosen = 0
+            AddHandler ok.Click, Sub() chosen = If(tree.SelectedNode Is Nothing, 0, CInt(tree.SelectedNode.Tag))
+            Return If(form.ShowDialog() = DialogResult.OK, chosen, 0)
         End Using
     End Function
 End Module

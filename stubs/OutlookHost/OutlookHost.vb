@@ -36,12 +36,22 @@ Public Module OutlookHost
         End If
         Dim dll = GetType(EllaNo.Connect).Assembly.Location
         EllaNo.Functions.SetKeyValue(EllaNo.Functions.HKEY_CLASSES_ROOT, "CLSID\{C7C749D6-3514-4FF2-9B4C-15A3B6D7DB27}\InprocServer32", "CodeBase", dll, EllaNo.Functions.REG_SZ)
+        Dim steps As New List(Of List(Of String))
+        For Each word In args.Skip(1)
+            If IsStep(word) OrElse steps.Count = 0 Then steps.Add(New List(Of String))
+            steps.Last().Add(word)
+        Next
+        ' Answers given first are for the windows that open while the add-in starts.
         User.Answer()
+        While steps.Count > 0 AndAlso steps(0)(0).ToLowerInvariant() = "answer"
+            User.Answer(steps(0).Skip(1).ToArray())
+            steps.RemoveAt(0)
+        End While
         Dim app As New Outlook.Application(args(0))
         Dim addin = CreateObject("EllaNo.Connect")
         Dim custom As Array = New Object() {}
         addin.OnConnection(app, 1, Nothing, custom)
-        CType(addin, EllaNo.Connect).OnStartupComplete(custom)
+        addin.OnStartupComplete(custom)
 
         Dim ribbon = XDocument.Parse(addin.GetCustomUI("Microsoft.Outlook.Explorer"))
         Dim actions As New Dictionary(Of String, String)
@@ -54,11 +64,10 @@ Public Module OutlookHost
         Next
 
         Dim ns = app.GetNamespace("MAPI")
-        Dim i = 1
-        While i < args.Length
-            Dim stepName = args(i).ToLowerInvariant()
-            Dim rest = args.Skip(i + 1).TakeWhile(Function(a) Not IsStep(a)).ToList()
-            Console.WriteLine("step    " & String.Join(" ", {args(i)}.Concat(rest)))
+        For Each words In steps
+            Dim stepName = words(0).ToLowerInvariant()
+            Dim rest = words.Skip(1).ToList()
+            Console.WriteLine("step    " & String.Join(" ", words))
             Select Case stepName
                 Case "select"
                     Dim source = Folder(ns, rest(0))
@@ -80,8 +89,7 @@ Public Module OutlookHost
                 Case Else
                     CallByName(addin, actions(Buttons(stepName)), CallType.Method, New RibbonControl(Buttons(stepName)))
             End Select
-            i += 1 + rest.Count
-        End While
+        Next
 
         addin.OnBeginShutdown(custom)
         addin.OnDisconnection(0, custom)

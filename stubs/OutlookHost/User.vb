@@ -8,7 +8,7 @@ Imports System.Windows.Forms
 
 Public Module User
     Private ReadOnly answers As New Queue(Of String)
-    Private ReadOnly timer As New Timer With {.Interval = 100}
+    <ThreadStatic> Private timer As Timer
     Private ReadOnly answered As New HashSet(Of Form)
     Private ReadOnly printed As New HashSet(Of Form)
 
@@ -19,7 +19,8 @@ Public Module User
         For Each t In texts
             answers.Enqueue(t)
         Next
-        If Not timer.Enabled Then
+        If timer Is Nothing Then
+            timer = New Timer With {.Interval = 100}
             AddHandler timer.Tick, AddressOf Look
             timer.Start()
         End If
