@@ -35,6 +35,7 @@ Public Class Session
         Environment.SetEnvironmentVariable("WIN32_REGISTRY", Path.Combine(Folder, "registry.reg"))
         Environment.SetEnvironmentVariable("OBSALIN_ARCHIVE", Path.Combine(Folder, "archive"))
         User.Reset()
+        User.Patience = 30
         Dim dll = GetType(EllaNo.Connect).Assembly.Location
         SetKeyValue(HKEY_CLASSES_ROOT, "CLSID\{C7C749D6-3514-4FF2-9B4C-15A3B6D7DB27}\InprocServer32", "CodeBase", dll, REG_SZ)
         SetKeyValue(HKEY_LOCAL_MACHINE, "Software\Wow6432Node\OBSALIN Digital\Obsalin32.1\Options", "ClientPath", Path.GetDirectoryName(dll) & "/", REG_SZ)

@@ -12,6 +12,10 @@ Public Module User
     Private ReadOnly answered As New HashSet(Of Form)
     Private ReadOnly printed As New HashSet(Of Form)
 
+    ''' <summary>Ticks of 100 ms a window waits for an answer before it is closed; 0: no limit.</summary>
+    Public Patience As Integer
+    Private waited As Integer
+
     ''' <summary>The title and text of each modal window seen, in turn.</summary>
     Public ReadOnly Seen As New List(Of String)
 
@@ -62,8 +66,17 @@ Public Module User
         If printed.Add(form) Then
             Seen.Add(TextOf(form))
             Console.WriteLine("window  " & TextOf(form))
+            waited = 0
         End If
-        If answers.Count = 0 Then Return
+        If answers.Count = 0 Then
+            waited += 1
+            If Patience > 0 AndAlso waited >= Patience Then
+                Console.WriteLine("closed  unanswered")
+                answered.Add(form)
+                form.Close()
+            End If
+            Return
+        End If
         answered.Add(form)
         Dim wanted = answers.Dequeue()
         Console.WriteLine("answer  " & wanted)
