@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Linq
+Imports System.Windows.Forms
 Imports System.Xml.Linq
 Imports EllaNo.Functions
 Imports Microsoft.Office.Core
@@ -42,6 +43,8 @@ Public Class Session
         SetKeyValue(HKEY_LOCAL_MACHINE, "Software\Wow6432Node\OBSALIN Digital\Obsalin32.1\Options", "Syslog", Folder & "/", REG_SZ)
         If loggedIn Then SetKeyValue(HKEY_CURRENT_USER, Options, "ActiveUser", "tester", REG_SZ)
         Client = CreateObject("OBSALIN.Professional")
+        Client.SelectView(1)
+        Client.GotoId(1)
     End Sub
 
     ''' <summary>An add-in setting under HKCU, as the configuration dialog writes it.</summary>
@@ -85,6 +88,17 @@ Public Class Session
         Dim ribbon = XDocument.Parse(Addin.GetCustomUI("Microsoft.Outlook.Explorer"))
         Dim button = ribbon.Descendants().First(Function(x) x.Name.LocalName = "button" AndAlso x.@id = buttonId)
         CallByName(Addin, button.@onAction, CallType.Method, New Control(buttonId))
+    End Sub
+
+    ''' <summary>Runs the action in the window once it shows.</summary>
+    Public Sub Inside(Of T As Form)(ByVal window As T, ByVal action As Action(Of T))
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   If Not window.Visible Then Return
+                                   timer.Dispose()
+                                   action(window)
+                               End Sub
+        timer.Start()
     End Sub
 
     Public Function Label(ByVal id As String) As String
