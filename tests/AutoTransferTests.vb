@@ -4,10 +4,6 @@ Imports System.Windows.Forms
 Imports Xunit
 
 Public Class AutoTransferTests
-    Private Shared Function PathOf(ByVal s As Session, ByVal entry As ArchiveEntry) As String
-        Return CStr(s.Client.GetObjRef(entry.ParentId, 0)).Replace("¶", "/")
-    End Function
-
     <Theory>
     <InlineData(Nothing, Nothing, Nothing, "/Mail/Received/{user}/Anna Berger")>
     <InlineData("0", "1", Nothing, "/Mail/Received/A/Anna Berger")>
@@ -25,7 +21,7 @@ Public Class AutoTransferTests
         Dim user = s.App.GetNamespace("MAPI").CurrentUser.Name
         Dim docs = s.Documents()
         Assert.Equal({"Offer", "Price list"}, docs.Select(Function(d) d.ShortName).ToArray())
-        Assert.All(docs, Sub(d) Assert.Equal(folder.Replace("{user}", user), PathOf(s, d)))
+        Assert.All(docs, Sub(d) Assert.Equal(folder.Replace("{user}", user), s.PathOf(d)))
         Dim progress = EllaNo.My.MyProject.Forms.OBSALINMailFrm
         Assert.Equal({" 2", "2", "Price list"}, {progress.MailTotal.Text, progress.MailNo.Text, progress.MailShort.Text})
     End Sub
@@ -41,7 +37,7 @@ Public Class AutoTransferTests
         s.Select(s.Mail("Sent Items", "a.eml", "Tom Keller <tom@example.com>", "Carl Dorn <carl@example.com>; Erik Faber <erik@example.com>", "Invoice"))
         s.Click("ButtonAutoTransfer")
         Dim doc = s.Documents().Single()
-        Assert.Equal("/Mail/Sent/Tom Keller/Carl Dorn", PathOf(s, doc))
+        Assert.Equal("/Mail/Sent/Tom Keller/Carl Dorn", s.PathOf(doc))
         Assert.Equal(references, doc.References.Count)
         If references > 0 Then Assert.Equal("¶Mail¶Sent¶Tom Keller¶Erik Faber", s.Client.GetObjRef(doc.References(0), 0))
     End Sub

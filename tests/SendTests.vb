@@ -7,10 +7,6 @@ Public Class SendTests
         Return s.Mail("Inbox", "new.eml", "Tom Keller <tom@example.com>", "Carl Dorn <carl@example.com>; Erik Faber <erik@example.com>", "Order")
     End Function
 
-    Private Shared Function PathOf(ByVal s As Session, ByVal entry As ArchiveEntry) As String
-        Return CStr(s.Client.GetObjRef(entry.ParentId, 0)).Replace("¶", "/")
-    End Function
-
     <Fact>
     Public Sub ASentMailIsFiledBelowTheTargetByItsFirstRecipient()
         Dim s As New Session()
@@ -21,7 +17,7 @@ Public Class SendTests
         Assert.False(s.App.RaiseItemSend(Outgoing(s)))
         Dim doc = s.Documents().Single()
         Assert.Equal("Order", doc.ShortName)
-        Assert.Equal("/Mail/Sent/Carl Dorn", PathOf(s, doc))
+        Assert.Equal("/Mail/Sent/Carl Dorn", s.PathOf(doc))
         Assert.Equal("¶Mail¶Sent¶Erik Faber", s.Client.GetObjRef(doc.References.Single(), 0))
     End Sub
 
@@ -68,7 +64,7 @@ Public Class SendTests
         If folder Is Nothing Then
             Assert.Empty(docs)
         Else
-            Assert.Equal(folder.Replace("{user}", s.App.GetNamespace("MAPI").CurrentUser.Name), PathOf(s, docs.Single()))
+            Assert.Equal(folder.Replace("{user}", s.App.GetNamespace("MAPI").CurrentUser.Name), s.PathOf(docs.Single()))
         End If
     End Sub
 

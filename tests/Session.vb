@@ -21,16 +21,6 @@ Public Class Session
     Public Addin As EllaNo.Connect
     Public Client As Object
 
-    Private Class Control
-        Implements IRibbonControl
-        Public Sub New(ByVal id As String)
-            Me.Id = id
-        End Sub
-        Public ReadOnly Property Id As String Implements IRibbonControl.Id
-        Public ReadOnly Property Context As Object Implements IRibbonControl.Context
-        Public ReadOnly Property Tag As String = "" Implements IRibbonControl.Tag
-    End Class
-
     Public Sub New(Optional ByVal loggedIn As Boolean = True)
         Directory.CreateDirectory(Mails)
         Environment.SetEnvironmentVariable("WIN32_REGISTRY", Path.Combine(Folder, "registry.reg"))
@@ -87,7 +77,7 @@ Public Class Session
     Public Sub Click(ByVal buttonId As String)
         Dim ribbon = XDocument.Parse(Addin.GetCustomUI("Microsoft.Outlook.Explorer"))
         Dim button = ribbon.Descendants().First(Function(x) x.Name.LocalName = "button" AndAlso x.@id = buttonId)
-        CallByName(Addin, button.@onAction, CallType.Method, New Control(buttonId))
+        CallByName(Addin, button.@onAction, CallType.Method, New RibbonControl(buttonId))
     End Sub
 
     ''' <summary>Runs the action in the window once it shows.</summary>
@@ -102,11 +92,11 @@ Public Class Session
     End Sub
 
     Public Function Label(ByVal id As String) As String
-        Return Addin.GetLabel(New Control(id))
+        Return Addin.GetLabel(New RibbonControl(id))
     End Function
 
     Public Function Picture(ByVal id As String) As stdole.IPictureDisp
-        Return Addin.GetImage(New Control(id))
+        Return Addin.GetImage(New RibbonControl(id))
     End Function
 
     ''' <summary>A structure entry created in the archive through the client: "A;B" below the root.</summary>
@@ -123,6 +113,11 @@ Public Class Session
             parent = id
         Next
         Return parent
+    End Function
+
+    ''' <summary>The folder an entry lies in, as "/A/B".</summary>
+    Public Function PathOf(ByVal entry As ArchiveEntry) As String
+        Return CStr(Client.GetObjRef(entry.ParentId, 0)).Replace("¶", "/")
     End Function
 
     Public Function Entries() As List(Of ArchiveEntry)

@@ -127,23 +127,11 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Selection
-        Private ReadOnly items As List(Of Object)
+        Inherits ItemList(Of Object)
 
-        Friend Sub New(ByVal items As List(Of Object))
-            Me.items = items
+        Friend Sub New(ByVal list As List(Of Object))
+            MyBase.New(list)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Object
-            Get
-                Return items(CInt(Index) - 1)
-            End Get
-        End Property
     End Class
 
     Public Class MailItem
@@ -299,12 +287,13 @@ Namespace Microsoft.Office.Interop.Outlook
         End Function
     End Class
 
-    Public Class Recipients
+    ''' <summary>A collection counted from 1, as Outlook's are.</summary>
+    Public Class ItemList(Of T)
         Implements IEnumerable
 
-        Private ReadOnly list As List(Of Recipient)
+        Private ReadOnly list As List(Of T)
 
-        Friend Sub New(ByVal list As List(Of Recipient))
+        Friend Sub New(ByVal list As List(Of T))
             Me.list = list
         End Sub
 
@@ -314,7 +303,7 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Recipient
+        Default Public ReadOnly Property Item(ByVal Index As Object) As T
             Get
                 Return list(CInt(Index) - 1)
             End Get
@@ -323,6 +312,14 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return list.GetEnumerator()
         End Function
+    End Class
+
+    Public Class Recipients
+        Inherits ItemList(Of Recipient)
+
+        Friend Sub New(ByVal list As List(Of Recipient))
+            MyBase.New(list)
+        End Sub
     End Class
 
     Public Class Recipient
@@ -343,29 +340,11 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Attachments
-        Implements IEnumerable
-
-        Private ReadOnly list As List(Of Attachment)
+        Inherits ItemList(Of Attachment)
 
         Friend Sub New(ByVal list As List(Of Attachment))
-            Me.list = list
+            MyBase.New(list)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Attachment
-            Get
-                Return list(CInt(Index) - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return list.GetEnumerator()
-        End Function
     End Class
 
     Public Class Attachment

@@ -12,19 +12,20 @@ Imports System.Xml.Linq
 Imports Microsoft.Office.Core
 Imports Outlook = Microsoft.Office.Interop.Outlook
 
+''' <summary>The ribbon control Outlook hands to the add-in's callbacks.</summary>
+Public Class RibbonControl
+    Implements IRibbonControl
+
+    Public Sub New(ByVal id As String)
+        Me.Id = id
+    End Sub
+
+    Public ReadOnly Property Id As String Implements IRibbonControl.Id
+    Public ReadOnly Property Context As Object Implements IRibbonControl.Context
+    Public ReadOnly Property Tag As String = "" Implements IRibbonControl.Tag
+End Class
+
 Public Module OutlookHost
-    Private Class RibbonControl
-        Implements IRibbonControl
-
-        Public Sub New(ByVal id As String)
-            Me.Id = id
-        End Sub
-
-        Public ReadOnly Property Id As String Implements IRibbonControl.Id
-        Public ReadOnly Property Context As Object Implements IRibbonControl.Context
-        Public ReadOnly Property Tag As String = "" Implements IRibbonControl.Tag
-    End Class
-
     Private ReadOnly Buttons As New Dictionary(Of String, String) From {
         {"archive", "ButtonTransfer"}, {"autotransfer", "ButtonAutoTransfer"}, {"search", "ButtonSearch"}, {"config", "ButtonCfg"}}
 
