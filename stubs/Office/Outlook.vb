@@ -246,25 +246,26 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
-        Private Function Header() As List(Of String)
+        ''' <summary>The mail as its file holds it: header lines, a blank line, the body.</summary>
+        Private Function FileText() As String
             Dim lines As New List(Of String) From {"From: " & SenderName & " <" & SenderEmailAddress & ">", "To: " & recipientLine,
                 "Subject: " & Subject, "Date: " & ReceivedTime.ToString("s")}
             lines.AddRange(attachmentPaths.Select(Function(a) "Attachment: " & a))
             lines.AddRange(props.Select(Function(p) p.Key & ": " & Convert.ToString(p.Value, Globalization.CultureInfo.InvariantCulture)))
-            Return lines
+            Return String.Join(vbCrLf, lines) & vbCrLf & vbCrLf & Body
         End Function
 
         Public Sub SaveAs(ByVal Path As String, Optional ByVal Type As Object = OlSaveAsType.olMSG)
             If CInt(Type) = OlSaveAsType.olHTML OrElse CInt(Type) = OlSaveAsType.olMHTML Then
-                System.IO.File.WriteAllText(Path, "<html><body><pre>" & Net.WebUtility.HtmlEncode(String.Join(vbCrLf, Header()) & vbCrLf & vbCrLf & Body) & "</pre></body></html>")
+                System.IO.File.WriteAllText(Path, "<html><body><pre>" & Net.WebUtility.HtmlEncode(FileText()) & "</pre></body></html>")
             Else
-                System.IO.File.WriteAllText(Path, String.Join(vbCrLf, Header()) & vbCrLf & vbCrLf & Body)
+                System.IO.File.WriteAllText(Path, FileText())
             End If
         End Sub
 
         Public Sub Save()
             ' Attachment paths stay relative to the mail's own folder.
-            System.IO.File.WriteAllText(file, String.Join(vbCrLf, Header()) & vbCrLf & vbCrLf & Body)
+            System.IO.File.WriteAllText(file, FileText())
         End Sub
 
         Public Sub Delete()
@@ -334,7 +335,7 @@ Namespace Microsoft.Office.Interop.Outlook
 
         Public ReadOnly Property PropertyAccessor As PropertyAccessor
             Get
-                Return New PropertyAccessor(New Dictionary(Of String, Object) From {{PropertyAccessor.PR_SMTP_ADDRESS, smtp}})
+                Return PropertyAccessor.OfAddress(smtp)
             End Get
         End Property
     End Class
@@ -383,6 +384,11 @@ Namespace Microsoft.Office.Interop.Outlook
             Me.props = props
         End Sub
 
+        ''' <summary>The accessor of a recipient or address entry: its SMTP address.</summary>
+        Friend Shared Function OfAddress(ByVal address As String) As PropertyAccessor
+            Return New PropertyAccessor(New Dictionary(Of String, Object) From {{PR_SMTP_ADDRESS, address}})
+        End Function
+
         ''' <summary>A property the item doesn't have raises an error, as in Outlook.</summary>
         Public Function GetProperty(ByVal SchemaName As String) As Object
             If Not props.ContainsKey(SchemaName) Then Throw New System.Runtime.InteropServices.COMException("The property """ & SchemaName & """ is unknown or cannot be found.")
@@ -414,7 +420,7 @@ Namespace Microsoft.Office.Interop.Outlook
 
         Public ReadOnly Property PropertyAccessor As PropertyAccessor
             Get
-                Return New PropertyAccessor(New Dictionary(Of String, Object) From {{PropertyAccessor.PR_SMTP_ADDRESS, address}})
+                Return PropertyAccessor.OfAddress(address)
             End Get
         End Property
     End Class
