@@ -67,8 +67,6 @@ Public Class ConfigTests
                                                                          c.Command1.PerformClick()
                                                                      End Sub)
                                          Press(f.ColorInfo)
-                                         ' Mono leaves the owner disabled when a modal dialog hides itself; Windows enables it.
-                                         f.Enabled = True
                                          s.Inside(EllaNo.My.MyProject.Forms.ColorDlg, Sub(c)
                                                                          c.ColorList.SelectedIndex = 4
                                                                          c.Command1.PerformClick()

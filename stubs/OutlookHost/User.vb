@@ -73,7 +73,7 @@ Public Module User
             If Patience > 0 AndAlso waited >= Patience Then
                 Console.WriteLine("closed  unanswered")
                 answered.Add(form)
-                form.Close()
+                form.DialogResult = DialogResult.Cancel
             End If
             Return
         End If
