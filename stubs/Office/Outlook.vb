@@ -272,9 +272,10 @@ Namespace Microsoft.Office.Interop.Outlook
             System.IO.File.Delete(file)
         End Sub
 
-        ''' <summary>Moves the mail's file into the folder; copies of its attachments go along.</summary>
+        ''' <summary>Moves the mail's file into the folder; copies of its attachments go along. In its own folder it stays.</summary>
         Public Function Move(ByVal DestFldr As MAPIFolder) As MailItem
             Dim dir = Path.GetDirectoryName(file)
+            If dir = DestFldr.FolderPath Then Return Me
             For Each a In attachmentPaths
                 Dim target = Path.Combine(DestFldr.FolderPath, a)
                 Directory.CreateDirectory(Path.GetDirectoryName(target))
