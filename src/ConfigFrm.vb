@@ -67,9 +67,10 @@ Friend Class ConfigFrm
   ''' <summary>
   ''' Each setting is read from the per-user key first. Only when that returns an empty string is
   ''' the machine value read. Only the HKLM path uses the WoW6432Node subkey. For on/off flags, any
-  ''' value other than 1 leaves the box unchecked.
+  ''' value other than 1 leaves the box unchecked. Init calls it once, before ReadIni fills the
+  ''' targets that the registry leaves empty; showing the form does not run it again.
   ''' </summary>
-  Public Sub ConfigFrm_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+  Public Sub ConfigFrm_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
     Dim outlMode As String
     ' Setting CheckState here raises AutoTransfer_CheckStateChanged only when the state actually
     ' changes from the designer default, which is unchecked.
@@ -590,9 +591,8 @@ Friend Class ConfigFrm
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "OnlyMailbox", "0", REG_SZ)
     End If
-    ' Hide keeps this instance alive. Load runs only on the first show of a form instance, so
-    ' showing this instance again reuses the current control values without reading the registry
-    ' again.
+    ' Hide keeps this instance alive. ConfigFrm_Load runs once, from init, so showing this
+    ' instance again reuses the current control values without reading the registry again.
     Me.Hide()
   End Sub
 
@@ -772,14 +772,12 @@ Friend Class ConfigFrm
     ' This needs at least one entry. If the first ReadColorInfo call is negative, the list is
     ' empty and SetSelected(0, True) raises ArgumentOutOfRangeException.
     ColorDlg.ColorList.SetSelected(0, True)
-    ' The ShowDialog result is ignored, so closing the dialog in any way still takes the current
-    ' selection.
-    ColorDlg.ShowDialog()
+    ' Only OK takes the selection; closing the list otherwise keeps the configured colour.
+    If ColorDlg.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
-    ' The saved value is the list position, not the ColorNo shown in the item text. The two match
-    ' only when the numbers run 0, 1, 2 and so on without gaps. Str adds a leading space for
-    ' non-negative numbers, so position 5 is stored as " 5".
-    ColorReceived.Text = Str(ColorDlg.ColorList.SelectedIndex)
+    ' The saved value is the ColorNo at the start of the item text. Str adds a leading space for
+    ' non-negative numbers, so colour 5 is stored as " 5".
+    ColorReceived.Text = Str(Val(Split(Trim(ColorDlg.ColorList.Text))(0)))
   End Sub
 	
   Private Sub ColorInfo1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ColorInfo1.Click
@@ -821,9 +819,9 @@ Friend Class ConfigFrm
       End If
     Loop
     ColorDlg.ColorList.SetSelected(0, True)
-    ColorDlg.ShowDialog()
+    If ColorDlg.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
-    ' List position, with the leading space from Str, as in ColorInfo_Click_1.
-    ColorSended.Text = Str(ColorDlg.ColorList.SelectedIndex)
+    ' The ColorNo, with the leading space from Str, as in ColorInfo_Click_1.
+    ColorSended.Text = Str(Val(Split(Trim(ColorDlg.ColorList.Text))(0)))
   End Sub
 End Class

@@ -36,7 +36,7 @@ Public Sub OnStartupComplete(ByRef custom As System.Array) Implements Extensibil
     ' OnStartupComplete.
     X.init(applicationObject)
 
-    Dim file As System.IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter("c:\test.txt", True)
+    Dim file As System.IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "test.txt"), True)
     file.AutoFlush = True
     file.WriteLine("Here is the first string.")
     file.Close()

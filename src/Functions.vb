@@ -301,9 +301,9 @@ GetKeyValueError:
         lrc = OSRegCreateKey(lKey, sKeyName, hKey)
         lrc = SetValueEx(hKey, sValueName, lValueType, vValueSetting)
         RegCloseKey(hKey)
-        ' True means only that no exception was raised. The API return codes in lrc are not
-        ' inspected. An exception returns False.
-        SetKeyValue = True
+        ' True means the value was written: a key that could not be created leaves the write
+        ' failing too. An exception returns False.
+        SetKeyValue = (lrc = ERROR_NONE)
 
 SetKeyValueExit:
         Exit Function

@@ -31,7 +31,7 @@ Public Class ConfigTests
                                      End Sub)
         s.Click("ButtonCfg")
         Assert.Equal({"OBSALIN for Outlook - Settings", "OK", "[USER]", "[AUTO]", "Mail;Out"}, shown.ToArray())
-        For Each setting In {"AutoSend=1", "AutoSaveBtnTarget=Mail;Inbox", "AutoSendTarget=Mail;Out", "OutlMode=2", "ArchivedPrefix=[USER]", "AutoSavePrefix=[AUTO]", "CheckArchive=0"}
+        For Each setting In {"AutoSend=1", "AutoSaveBtnTarget=Mail;Inbox", "AutoSendTarget=Mail;Out", "OutlMode=2", "ArchivedPrefix=[USER]", "AutoSavePrefix=[AUTO]", "CheckArchive=0", "AutoSaveBtnTargetSended=Mail;Sent"}
             Dim pair = setting.Split("="c)
             Assert.Equal(pair(1), GetKeyValueEx(HKEY_CURRENT_USER, Session.Settings, pair(0)))
         Next
