@@ -647,6 +647,7 @@ ArchiveNotSelected:
 NoRecipients:
                                         If bDebugMode = True Then dfile.WriteLine("No Recipients received")
                                         ReciList = "No Recipients"
+                                        On Error GoTo -1 ' ends the trapped error, so the next one is trapped too
                                         On Error Resume Next
 RecipientsDone:
                                         If (myObsalin.Version >= 300350 And ELOproduct = "ELOprofessional") Or (ELOproduct = "ELOoffice" And myObsalin.Version > 500240) Then
@@ -924,6 +925,7 @@ RecipientsDone:
                                                 Kill(TempPath & "OBSALIN_" & AttFileName)
                                             End If
 NextAttachment1:
+                                            On Error GoTo -1 ' ends the trapped error, so the next one is trapped too
                                         Next
                                         On Error Resume Next
                                     End If
@@ -979,9 +981,9 @@ NextAttachment1:
                                         res = 1
                                     End If
 
-                                    ' A negative result keeps the mail. 0 and 1 both go on to the
-                                    ' transfer step.
-                                    If res < 0 Then
+                                    ' A result below 1 keeps the mail; only a file in the postbox
+                                    ' goes on to the transfer step.
+                                    If res < 1 Then
                                         bDelItem = False
                                         Ret = MsgBox(OL_ErrorMoveToMailbox & ": " & TempFileName & ", " & GrpFile, MsgBoxStyle.OkOnly, "OBSALIN")
                                     Else
@@ -1032,8 +1034,8 @@ NextAttachment1:
                                                     End If
                                                 End If
                                                 ' -1 from OBSALIN_MAILBTNDEST drops the postbox file and
-                                                ' sets res to 0. The mail is not counted as failed,
-                                                ' but no move, prefix or archived property follows.
+                                                ' sets res to 0, so the mail is kept, and no move,
+                                                ' prefix or archived property follows.
                                                 If myObsalin.ActionKey = -1 Then
                                                     Kill(myObsalin.ActivePostFile)
                                                     res = 0
@@ -1059,7 +1061,6 @@ NextAttachment1:
                                                                 If bDebugMode = True Then dfile.WriteLine("Try to write ELOarchived field for save button")
                                                                 On Error Resume Next
                                                                 If bDebugMode = True Then dfile.WriteLine("Write field ObsalinArchived")
-                                                                On Error GoTo 0
                                                                 ID = myObsalin.GetEntryId(-2)
                                                                 sValue = myObsalin.GetGuidFromObj(ID)
                                                                 If bDebugMode = True Then dfile.WriteLine("Obsalin guid=" & sValue)
@@ -1095,9 +1096,9 @@ NextAttachment1:
                                             res = 1
                                         End If
 
-                                        ' A negative result from MoveToArchive keeps the mail and
-                                        ' stops its attachment handling.
-                                        If res < 0 Then
+                                        ' A result below 1 from MoveToArchive, or a dropped postbox
+                                        ' file, keeps the mail and stops its attachment handling.
+                                        If res < 1 Then
                                             bDelItem = False
                                             MsgBox(OL_TransferToArchive, MsgBoxStyle.OkOnly, "OBSALIN")
                                         Else
@@ -1168,6 +1169,7 @@ NextAttachment1:
                                                             AttNo = AttNo + 1
                                                         End If
 NextAttachment2:
+                                                        On Error GoTo -1 ' ends the trapped error, so the next one is trapped too
                                                     Next
                                                     On Error Resume Next
                                                 End If
@@ -1354,6 +1356,7 @@ NextAttachment2:
                                                                 Else
                                                                     bDelItem = False
                                                                     Kill(myObsalin.ActivePostFile)
+                                                                    GoTo NextAttachment3
                                                                 End If
                                                                 If bDebugMode = True Then dfile.WriteLine("MoveToArchive finished")
                                                                 ' Read directly after this attachment's
@@ -1366,6 +1369,7 @@ NextAttachment2:
                                                         End If
                                                     End If
 NextAttachment3:
+                                                    On Error GoTo -1 ' ends the trapped error, so the next one is trapped too
                                                 Next
                                                 On Error Resume Next
                                             End If

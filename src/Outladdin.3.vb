@@ -94,6 +94,8 @@ Partial Public Class Outladdin
 			If bDebugMode = True Then dfile.WriteLine("OutlMask SearchMask= " & searchmask)
 			'UPGRADE_WARNING: Couldn't resolve default property of object myObsalin.LookupMaskName. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			mask = myObsalin.LookupMaskName(searchmask)
+			' A configured form that is not found falls back to form 0, as above.
+			If mask < 0 Then mask = 0
 		End If
 		
 		'UPGRADE_WARNING: Couldn't resolve default property of object myObsalin.PrepareObject. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'

@@ -282,7 +282,10 @@ Partial Public Class Outladdin
                End If
             Else
                Dim objRecipients As Object
+               ' Outlook's guard may refuse the recipients; the mail is then sent without archiving.
+               On Error Resume Next
                objRecipients = Item.Recipients
+               If objRecipients Is Nothing Then Exit Sub
                If (bDebugMode) Then dfile.WriteLine("Access to Recipients allowed")
                 On Error GoTo 0
                myObsalinDest = objRecipients(1).Name

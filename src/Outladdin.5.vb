@@ -172,7 +172,7 @@ Partial Public Class Outladdin
             If bDebugMode Then dfile.WriteLine("Type = EX")
 
             oFld = Recips.sender
-            AddressEntries = oFld.Fields(&H800B001E)
+            AddressEntries = oFld.Fields(&H800F101E)
 
             ' Take the first entry with the "SMTP:" prefix. If none matches, strSMTP is never
             ' assigned and Nothing is returned.
@@ -249,7 +249,7 @@ Partial Public Class Outladdin
                     Addr = .Recipients(Index).AddressEntry.Fields(&H39FE001E)
                 End With
 
-                strSMTP = Addr
+                strSMTP = Addr.Value
 
             Else
 

@@ -110,7 +110,7 @@ Partial Public Class Outladdin
                         MsgBox(sErrDelete & ": " & myTempFileName)
                     End If
                     Err.Clear()
-                    On Error Resume Next
+                    On Error GoTo 0
                 End If
                 If TypeName(OutlItem) <> "PostItem" Then
                     If UCase(OutlItem.MessageClass) <> "IPM.NOTE.SMIME" Then
@@ -168,7 +168,7 @@ Partial Public Class Outladdin
                     MsgBox(sErrDelete & ": " & myTempFileName)
                 End If
                 Err.Clear()
-                On Error Resume Next
+                On Error GoTo 0
             End If
 
             ' Save the current item to a temporary file
@@ -481,10 +481,8 @@ Partial Public Class Outladdin
                                                 On Error Resume Next
                                                 If bDebugMode Then dfile.WriteLine("Write field ObsalinArchived")
 
-                                                ' Error trapping is off from here, so a failing
-                                                ' GetGuidFromObj, SetProperty or Save raises an
-                                                ' error to the caller.
-                                                On Error GoTo 0
+                                                ' A failing GetGuidFromObj, SetProperty or Save
+                                                ' is skipped; the mail stays filed.
 
                                                 ID = myObsalin.GetEntryId(-2)
                                                 MyGuid = myObsalin.GetGuidFromObj(ID)
@@ -538,8 +536,6 @@ Partial Public Class Outladdin
                                                 On Error Resume Next
                                                 If bDebugMode Then dfile.WriteLine("Write field ObsalinArchived")
 
-                                                On Error GoTo 0
-
                                                 ID = myObsalin.GetEntryId(-2)
                                                 MyGuid = myObsalin.GetGuidFromObj(ID)
                                                 If bDebugMode Then dfile.WriteLine("Obsalin guid=" & MyGuid)
@@ -589,7 +585,7 @@ Partial Public Class Outladdin
 
             ' From the second recipient on, each recipient gets a reference to the same document
             ' in its own folder. The object is saved here and reloaded after the loop.
-            If myReci.Count > 1 And ObsalinName <> "" Then
+            If myReci IsNot Nothing AndAlso myReci.Count > 1 And ObsalinName <> "" Then
                 If bDebugMode Then dfile.WriteLine("Get IgnoreAdditionalRecipients")
                 If ConfigFrm.IgnoreAdditionalRecipients.CheckState <> CheckState.Checked Then
                     If bDebugMode Then dfile.WriteLine("IgnoreAdditionalRecipients <> 1")
@@ -744,6 +740,7 @@ SkipAdditionalParents:
                     Kill(TempFolder & "OBSALIN_" & myFileName)
                 End If
 NextAttach:
+                On Error GoTo -1 ' ends the trapped error, so the next one is trapped too
             Next attach
 
             On Error Resume Next
@@ -857,8 +854,9 @@ NextAttach:
                         ShowInfoMsg("OBSALIN", myDocName, "")
                     Else
                         bDelItem = False
-                        ' If the move fails, the file is removed from the postbox.
+                        ' If the move fails, the file is removed from the postbox and nothing is linked.
                         Kill(myObsalin.ActivePostFile)
+                        GoTo NextAttach2
                     End If
 
                     myAttachId = myObsalin.GetEntryId(-2)
@@ -867,6 +865,7 @@ NextAttach:
 
                 End If
 NextAttach2:
+                On Error GoTo -1 ' ends the trapped error, so the next one is trapped too
             Next attach
 
             On Error Resume Next

@@ -63,6 +63,9 @@ Partial Public Class Outladdin
         If bDebugMode Then dfile.WriteLine("Uninit application")
 
         If bDebugMode Then dfile.WriteLine("Close log file")
+        If bDebugMode Then dfile.Close()
+        bDebugMode = False
+        AutoSendDialog.bDebugMode = False
     End Sub
 
 

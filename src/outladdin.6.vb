@@ -132,11 +132,14 @@ Partial Public Class Outladdin
         ' seconds. A difference of 0.0000116 is about one second.
         If bDebugMode Then dfile.WriteLine(Str(Now.ToOADate()) & " Start read Bigini")
         ' A per-user Macros\Language value replaces the language taken from Outlook. The INI
-        ' System/Language entry is read only when this lookup returns an empty string.
+        ' System/Language entry is read only when this lookup returns an empty string, and the
+        ' language taken from Outlook stays when neither names one.
+        tmp = Language
         Language = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\Macros", "Language")
         If Language = "" Then
             OBSALINReadBigIni(S2, "System", "Language", Language)
         End If
+        If Language = "" Then Language = tmp
         If bDebugMode Then dfile.WriteLine("Language = " & Language)
         ' Prefer and TreeViewStart come from the System section, so they do not depend on the
         ' chosen language.
@@ -206,11 +209,11 @@ Partial Public Class Outladdin
             End If
         End If
 
-        ' The sent-items target is keyed on the AutoSaveBtnTarget value, not a value of its own.
-        ' When neither hive holds that value, it gets the OL_OutboxDefault text.
-        b = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
+        ' The sent-items target gets the OL_OutboxDefault text when neither hive holds
+        ' AutoSaveBtnTargetSended.
+        b = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTargetSended")
         If b = "" Then
-            b = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
+            b = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "AutoSaveBtnTargetSended")
             If b = "" Then
                 OBSALINReadBigIni(S2, Language, "OL_OutboxDefault", sTmp)
                 ConfigFrm.AutoSaveBtnTargetSended.Text = sTmp

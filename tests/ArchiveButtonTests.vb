@@ -89,10 +89,15 @@ Public Class ArchiveButtonTests
         s.Setting("OutlMode", "2")
         s.ArchiveFolder("Mail;Received")
         s.Start()
-        s.Select(TwoMails(s)(0))
+        ' Attachments that cannot be saved are skipped, and the next mail is still filed.
+        Dim photos = s.Mail("Inbox", "c.eml", "Erik Faber <erik@example.com>", "Tom Keller <tom@example.com>", "Photos", "1.jpg", "", "2.jpg", "")
+        File.Delete(Path.Combine(s.Mails, "Inbox", "files", "1.jpg"))
+        File.Delete(Path.Combine(s.Mails, "Inbox", "files", "2.jpg"))
+        s.Select(photos, TwoMails(s)(0))
         User.Answer("Received")
         s.Click("ButtonTransfer")
-        Dim doc = s.Documents().Single()
+        Assert.Empty(s.Documents().Single(Function(d) d.ShortName = "Photos").Attachments)
+        Dim doc = s.Documents().Single(Function(d) d.ShortName = "Offer")
         Assert.Equal(1, doc.Attachments.Count)
         Assert.Equal("12 shelves", File.ReadAllText(Path.Combine(doc.Path & ".attachments", doc.Attachments(0))))
     End Sub

@@ -1,4 +1,5 @@
 Imports Outlook = Microsoft.Office.Interop.Outlook
+Imports System.IO
 Imports System.Linq
 Imports System.Windows.Forms
 Imports Xunit
@@ -40,6 +41,20 @@ Public Class AutoTransferTests
         Assert.Equal("/Mail/Sent/Tom Keller/Carl Dorn", s.PathOf(doc))
         Assert.Equal(references, doc.References.Count)
         If references > 0 Then Assert.Equal("¶Mail¶Sent¶Tom Keller¶Erik Faber", s.Client.GetObjRef(doc.References(0), 0))
+    End Sub
+
+    <Fact>
+    Public Sub InMode2AttachmentsThatCannotBeSavedAreSkipped()
+        Dim s As New Session()
+        s.Setting("OutlMode", "2")
+        s.ArchiveFolder("Mail;Received")
+        s.Start()
+        Dim photos = s.Mail("Inbox", "a.eml", "Erik Faber <erik@example.com>", "Tom Keller <tom@example.com>", "Photos", "1.jpg", "", "2.jpg", "")
+        File.Delete(Path.Combine(s.Mails, "Inbox", "files", "1.jpg"))
+        File.Delete(Path.Combine(s.Mails, "Inbox", "files", "2.jpg"))
+        s.Select(photos, s.Mail("Inbox", "b.eml", "Anna Berger <anna@example.com>", "Tom Keller <tom@example.com>", "Offer", "offer.txt", "12 shelves"))
+        s.Click("ButtonAutoTransfer")
+        Assert.Equal({"Offer 1", "Photos 0"}, s.Documents().Select(Function(d) d.ShortName & " " & d.Attachments.Count).OrderBy(Function(d) d).ToArray())
     End Sub
 
     <Fact>

@@ -31,6 +31,17 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub WithoutALanguageInTheRegistryOrTheClientsIniTheTextsAreInOutlooks()
+        Dim s As New Session()
+        Dim client = Directory.CreateDirectory(Path.Combine(s.Folder, "client")).FullName
+        Dim ini = Path.Combine(Path.GetDirectoryName(GetType(EllaNo.Connect).Assembly.Location), "ObsalinMakro.ini")
+        File.WriteAllLines(Path.Combine(client, "ObsalinMakro.ini"), File.ReadAllLines(ini).Where(Function(l) Not l.StartsWith("Language=")))
+        SetKeyValue(HKEY_LOCAL_MACHINE, "Software\Wow6432Node\OBSALIN Digital\Obsalin32.1\Options", "ClientPath", client & "/", REG_SZ)
+        s.Start()
+        Assert.Equal("OBSALIN for Outlook - Settings", EllaNo.My.MyProject.Forms.ConfigFrm.Text)
+    End Sub
+
+    <Fact>
     Public Sub ImagesArePicturesOfTheButtonsPngs()
         Dim s As New Session()
         s.Start()
