@@ -32,9 +32,8 @@ Friend Class ConfigFrm
 	End Sub
 	
 	Private Sub cbAutoSavePrefix_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cbAutoSavePrefix.CheckStateChanged
-		' CheckState 1 is Checked. Indeterminate disables the prefix box here, although OK would
-		' still save the flag as "1".
-		If cbAutoSavePrefix.CheckState = 1 Then
+		' Indeterminate disables the prefix box here, although OK would still save the flag as "1".
+		If cbAutoSavePrefix.CheckState = CheckState.Checked Then
 			AutoSavePrefix.Enabled = True
 		Else
 			AutoSavePrefix.Enabled = False
@@ -42,7 +41,7 @@ Friend Class ConfigFrm
 	End Sub
 	
 	Private Sub cbSavedPrefix_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cbSavedPrefix.CheckStateChanged
-		If cbSavedPrefix.CheckState = 1 Then
+		If cbSavedPrefix.CheckState = CheckState.Checked Then
 			ArchivedPrefix.Enabled = True
 		Else
 			ArchivedPrefix.Enabled = False
@@ -426,8 +425,8 @@ Friend Class ConfigFrm
   End Sub
 
 	Private Sub ManualTarget_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-		If ManualTarget.CheckState = 1 Then
-			OnlyMailbox.CheckState = 0
+		If ManualTarget.CheckState = CheckState.Checked Then
+			OnlyMailbox.CheckState = CheckState.Unchecked
 		End If
 	End Sub
 
@@ -472,59 +471,59 @@ Friend Class ConfigFrm
 
     ' The test is "<> 0", so an Indeterminate check box is saved as "1". The enable handlers above
     ' test "= 1" instead, and treat Indeterminate as off.
-    If (ObsalinObjTypeMail.CheckState <> 0) Then
+    If (ObsalinObjTypeMail.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ObsalinObjTypeMail", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ObsalinObjTypeMail", "0", REG_SZ)
     End If
-    If (AutoSendShowDialog.CheckState <> 0) Then
+    If (AutoSendShowDialog.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSendShowDialog", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSendShowDialog", "0", REG_SZ)
     End If
 
-    If (ShowEditObject.CheckState <> 0) Then
+    If (ShowEditObject.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSendShowEditObject", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSendShowEditObject", "0", REG_SZ)
     End If
 
-    If (NotDocLevel.CheckState <> 0) Then
+    If (NotDocLevel.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "NotDocLevel", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "NotDocLevel", "0", REG_SZ)
     End If
-    If (OwnIndex.CheckState <> 0) Then
+    If (OwnIndex.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "OwnReg", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "OwnReg", "0", REG_SZ)
     End If
-    If (cbAutoSavePrefix.CheckState <> 0) Then
+    If (cbAutoSavePrefix.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForAutosavedDocuments", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForAutosavedDocuments", "0", REG_SZ)
     End If
-    If (cbSavedPrefix.CheckState <> 0) Then
+    If (cbSavedPrefix.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForArchivedDocuments", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForArchivedDocuments", "0", REG_SZ)
     End If
-    If (RegAndOwnIndex.CheckState <> 0) Then
+    If (RegAndOwnIndex.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "RegAndOwnIndex", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "RegAndOwnIndex", "0", REG_SZ)
     End If
-    If (MyNameIndex.CheckState <> 0) Then
+    If (MyNameIndex.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "MyNameIndex", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "MyNameIndex", "0", REG_SZ)
     End If
-    If (ManualTarget.CheckState <> 0) Then
+    If (ManualTarget.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "QueryDest", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "QueryDest", "0", REG_SZ)
     End If
-    If (DeleteSavedDocuments.CheckState <> 0) Then
+    If (DeleteSavedDocuments.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "DeleteSavedDocuments", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "DeleteSavedDocuments", "0", REG_SZ)
@@ -561,32 +560,32 @@ Friend Class ConfigFrm
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "OutlMode", "9", REG_SZ)
     End If
 
-    If (ShowIndexForm.CheckState <> 0) Then
+    If (ShowIndexForm.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ShowIndexForm", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ShowIndexForm", "0", REG_SZ)
     End If
-    If (ShowSuccessMsg.CheckState <> 0) Then
+    If (ShowSuccessMsg.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ShowSuccessMsg", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ShowSuccessMsg", "0", REG_SZ)
     End If
-    If (ObjShortWithA.CheckState <> 0) Then
+    If (ObjShortWithA.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ObjShortWithA", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ObjShortWithA", "0", REG_SZ)
     End If
-    If (DebugMode.CheckState <> 0) Then
+    If (DebugMode.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "Debug", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "Debug", "0", REG_SZ)
     End If
-    If (GotoId.CheckState <> 0) Then
+    If (GotoId.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "GotoId", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "GotoId", "0", REG_SZ)
     End If
-    If (OnlyMailbox.CheckState <> 0) Then
+    If (OnlyMailbox.CheckState <> CheckState.Unchecked) Then
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "OnlyMailbox", "1", REG_SZ)
     Else
       blnDummy = SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "OnlyMailbox", "0", REG_SZ)
@@ -597,8 +596,8 @@ Friend Class ConfigFrm
   End Sub
 
   Private Sub OnlyMailbox_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-    If OnlyMailbox.CheckState = 1 Then
-      ManualTarget.CheckState = 0
+    If OnlyMailbox.CheckState = CheckState.Checked Then
+      ManualTarget.CheckState = CheckState.Unchecked
     End If
   End Sub
 

@@ -92,7 +92,7 @@ Partial Public Class Outladdin
         ' QueryDest is read per user (HKEY_CURRENT_USER) first. Only an empty per-user value falls
         ' back to the machine-wide 32-bit key. "0", "n" and "N" turn the destination dialog off;
         ' any other value, including an empty machine-wide one, turns it on.
-        sValue = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "QueryDest").ToString()
+        sValue = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "QueryDest").ToString()
         If sValue <> "" Then
             If sValue = "0" Or sValue = "n" Or sValue = "N" Then
                 If bDebugMode = True Then dfile.WriteLine("CU QueryReg=FALSE")
@@ -101,7 +101,7 @@ Partial Public Class Outladdin
                 QueryReg = True
             End If
         Else
-            sValue = GetKeyValueEx(&H80000002, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "QueryDest").ToString()
+            sValue = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "QueryDest").ToString()
             If sValue = "0" Or sValue = "n" Or sValue = "N" Then
                 If bDebugMode = True Then dfile.WriteLine("LM QueryReg=FALSE")
                 QueryReg = False
@@ -118,12 +118,12 @@ Partial Public Class Outladdin
         If ActiveObsalin = 1 Then
             myObsalin = CreateObject(GetObsalinProgId("ELOprofessional"))
             ELOproduct = "ELOprofessional"
-            PostBoxDir = GetKeyValueEx(&H80000002, "Software\WoW6432Node\OBSALIN Digital\Obsalin32.1\Options", "Syslog").ToString()
+            PostBoxDir = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\Obsalin32.1\Options", "Syslog").ToString()
         End If
         If ActiveObsalin = 2 Then
             myObsalin = CreateObject(GetObsalinProgId("ELOoffice"))
             ELOproduct = "ELOoffice"
-            PostBoxDir = GetKeyValueEx(&H80000002, "Software\WoW6432Node\OBSALIN Digital\Obsalin32.2\Options", "Syslog").ToString()
+            PostBoxDir = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\Obsalin32.2\Options", "Syslog").ToString()
         End If
 
         ' When archive checking is on, the run stops if no client object was created or the client
@@ -153,7 +153,7 @@ Partial Public Class Outladdin
             sValue = ""
             ' Same lookup order as QueryDest: a per-user value wins, and the machine-wide key is
             ' read only when the per-user value is empty.
-            sValue = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "OutlMode").ToString()
+            sValue = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "OutlMode").ToString()
             If sValue <> "" Then
                 If sValue = "0" Then
                     If bDebugMode = True Then dfile.WriteLine("OutlMode from Registry -> No entry -> OutlMode=1")
@@ -166,7 +166,7 @@ Partial Public Class Outladdin
                     If bDebugMode = True Then dfile.WriteLine("OutlMode from Registry=" & CStr(OutlMode))
                 End If
             Else
-                sValue = GetKeyValueEx(&H80000002, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "OutlMode").ToString()
+                sValue = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "OutlMode").ToString()
                 If sValue = "0" Then
                     If bDebugMode = True Then dfile.WriteLine("OutlMode from Registry -> No entry -> OutlMode=1")
                     OutlMode = 1
@@ -199,12 +199,11 @@ Partial Public Class Outladdin
                     ' view 1, the mail itself is not saved by SaveAs.
                     Select Case OutlMode
                         Case 1, 8, 9
-                            ' OlSaveAsType 9 is olMSGUnicode and 3 is olMSG; modes 1, 8 and 9 all
-                            ' save the mail as a .msg file.
+                            ' Modes 1, 8 and 9 all save the mail as a .msg file.
                             If sUseUniCodeMsgFormat = "1" Then
-                                OutlType = 9
+                                OutlType = Outlook.OlSaveAsType.olMSGUnicode
                             Else
-                                OutlType = 3
+                                OutlType = Outlook.OlSaveAsType.olMSG
                             End If
                             FileExt = "msg"
                             If bDebugMode = True Then dfile.WriteLine("Save as msg")
@@ -222,20 +221,19 @@ Partial Public Class Outladdin
                             If bDebugMode = True Then dfile.WriteLine("Save as txt")
                     End Select
 
-                    ' Only text saves (OutlType 0, olTXT) are switched. A version string starting
-                    ' with "12." saves as MHTML (10), others as HTML (5). Msg saves are never
-                    ' changed.
+                    ' Only text saves are switched. A version string starting with "12." saves as
+                    ' MHTML, others as HTML. Msg saves are never changed.
                     If sUseHtmlInsteadOfTxt = "1" Then
                         If bDebugMode = True Then dfile.WriteLine("UseHtmlInsteadOfTxt")
-                        If OutlType = 0 Then
+                        If OutlType = Outlook.OlSaveAsType.olTXT Then
                             If StrComp("12.", VB.Left(OutlookApplication_definst.Version, 3)) = 0 Then
                                 If bDebugMode = True Then dfile.WriteLine("Set to MHT")
                                 FileExt = "mht"
-                                OutlType = 10
+                                OutlType = Outlook.OlSaveAsType.olMHTML
                             Else
                                 If bDebugMode = True Then dfile.WriteLine("Set to HTML")
                                 FileExt = "html"
-                                OutlType = 5
+                                OutlType = Outlook.OlSaveAsType.olHTML
                             End If
                         End If
                     End If
@@ -472,7 +470,7 @@ ArchiveNotSelected:
                                     ' posts, S/MIME messages, contacts or reports. Going over the
                                     ' limit ends the whole run; mails handled earlier in the loop
                                     ' stay filed.
-                                    If OutlType = 3 Or OutlType = 9 Then
+                                    If OutlType = Outlook.OlSaveAsType.olMSG Or OutlType = Outlook.OlSaveAsType.olMSGUnicode Then
                                         If bDebugMode = True Then dfile.WriteLine("TypeName = " & TypeName(MyItem))
                                         If TypeName(MyItem) <> "PostItem" Then
                                             If UCase(MyItem.MessageClass) <> "IPM.NOTE.SMIME" Then
@@ -495,7 +493,7 @@ ArchiveNotSelected:
                                     If bDebugMode = True Then dfile.WriteLine("Try to save file")
                                     ' For an HTML save the body is switched to HTML format (2) for
                                     ' SaveAs and then set back, so the mail keeps its own format.
-                                    If OutlType = 5 Then
+                                    If OutlType = Outlook.OlSaveAsType.olHTML Then
                                         OldBodyFormat = MyItem.BodyFormat
                                         If OldBodyFormat <> 2 Then
                                             MyItem.BodyFormat = 2
@@ -694,14 +692,14 @@ RecipientsDone:
                                     sDevice = Space(400)
                                     res = GetProfileString("windows", "device", vbNullString, sDevice, Len(sDevice))
                                     If bDebugMode = True Then dfile.WriteLine("Looking for grp file in " & sDruckTempPath)
-                                    PrintModeGrp = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpfile")
+                                    PrintModeGrp = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpfile")
                                     If bDebugMode = True Then dfile.WriteLine("GetKeyValue PrintModeGrp=" & PrintModeGrp)
-                                    PrintMode = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\TiffPrinter", "PrintToArchive")
+                                    PrintMode = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintToArchive")
                                     If bDebugMode = True Then dfile.WriteLine("GetKeyValue PrintMode=" & PrintMode)
                                     If bDebugMode = True Then dfile.WriteLine("SetKeyValue PrintToArchive = 0")
-                                    SetKeyValue(&H80000001, "Software\OBSALIN Digital\TiffPrinter", "PrintToArchive", "0", 1)
+                                    SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintToArchive", "0", REG_SZ)
                                     If bDebugMode = True Then dfile.WriteLine("SetKeyValue PrintGrpFile = 1")
-                                    SetKeyValue(&H80000001, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpFile", "1", 1)
+                                    SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpFile", "1", REG_SZ)
                                     ' Only a .grp file in sDruckTempPath together with a non-empty
                                     ' TempFileName ends this loop. Between checks, DoEvents is
                                     ' called 10001 times so Outlook stays responsive.
@@ -718,11 +716,11 @@ RecipientsDone:
                                     Loop
                                     If PrintMode = "1" Then
                                         If bDebugMode = True Then dfile.WriteLine("SetKeyValue PrintToArchive = 1")
-                                        SetKeyValue(&H80000001, "Software\OBSALIN Digital\TiffPrinter", "PrintToArchive", "1", 1)
+                                        SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintToArchive", "1", REG_SZ)
                                     End If
                                     If PrintModeGrp = "0" Then
                                         If bDebugMode = True Then dfile.WriteLine("SetKeyValue PrintGrpFile = 0")
-                                        SetKeyValue(&H80000001, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpFile", "0", 1)
+                                        SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpFile", "0", REG_SZ)
                                     End If
                                 End If
 

@@ -3,11 +3,6 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
 
 
 Partial Public Class Outladdin
-	
-#Region "Windows Function Declarations"
-#End Region
-	
-	
 
 	'objects
 	#Region "Outlook-Object Event Handlers"

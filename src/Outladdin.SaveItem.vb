@@ -50,25 +50,23 @@ Partial Public Class Outladdin
         Dim myAttachId As Integer
         Dim myStatus As Integer
 
-        ' Modes 5, 6 and 7 match no case, so myType stays 0 and myExt stays empty. The numbers are
-        ' Outlook SaveAs types: 3 is MSG, 9 is Unicode MSG, 0 is plain text, 5 is HTML and 10 is
-        ' MHT.
+        ' Modes 5, 6 and 7 match no case, so myType stays 0 (olTXT) and myExt stays empty.
         Select Case OutlMode
             Case 1, 8, 9
                 If sUseUniCodeMsgFormat = "1" Then
-                    myType = 9
+                    myType = OlSaveAsType.olMSGUnicode
                 Else
-                    myType = 3
+                    myType = OlSaveAsType.olMSG
                 End If
                 myExt = "msg"
             Case 2
-                myType = 0
+                myType = OlSaveAsType.olTXT
                 myExt = "txt"
             Case 3
-                myType = 0
+                myType = OlSaveAsType.olTXT
                 myExt = "txt"
             Case 4
-                myType = 0
+                myType = OlSaveAsType.olTXT
                 myExt = "txt"
         End Select
 
@@ -76,17 +74,17 @@ Partial Public Class Outladdin
 
         If sUseHtmlInsteadOfTxt = "1" Then
             If bDebugMode Then dfile.WriteLine("UseHtmlInsteadOfTxt")
-            If myType = 0 Then
-                ' When the Outlook version starts with "12.", the body is saved as MHT (type 10).
-                ' Any other version saves it as HTML (type 5).
+            If myType = OlSaveAsType.olTXT Then
+                ' When the Outlook version starts with "12.", the body is saved as MHT. Any other
+                ' version saves it as HTML.
                 If StrComp("12.", Left(OutlookApplication_definst.Version, 3)) = 0 Then
                     If bDebugMode Then dfile.WriteLine("Set to MHT")
                     myExt = "mht"
-                    myType = 10
+                    myType = OlSaveAsType.olMHTML
                 Else
                     If bDebugMode Then dfile.WriteLine("Set to HTML")
                     myExt = "html"
-                    myType = 5
+                    myType = OlSaveAsType.olHTML
                 End If
             End If
         End If
@@ -123,9 +121,9 @@ Partial Public Class Outladdin
                     End If
                 End If
                 If sUseUniCodeMsgFormat = "1" Then
-                    OutlItem.SaveAs(myTempFileName, 9)
+                    OutlItem.SaveAs(myTempFileName, OlSaveAsType.olMSGUnicode)
                 Else
-                    OutlItem.SaveAs(myTempFileName, 3)
+                    OutlItem.SaveAs(myTempFileName, OlSaveAsType.olMSG)
                 End If
                 myObsalin.SetCookie("OfficeFileName", myTempFileName)
             End If
@@ -173,7 +171,7 @@ Partial Public Class Outladdin
 
             ' Save the current item to a temporary file
 
-            If myType = 3 Or myType = 9 Then
+            If myType = OlSaveAsType.olMSG Or myType = OlSaveAsType.olMSGUnicode Then
                 If TypeName(OutlItem) <> "PostItem" Then
                     If TypeName(OutlItem) <> "ReportItem" Then
                         If UCase(OutlItem.MessageClass) <> "IPM.NOTE.SMIME" Then
@@ -186,7 +184,7 @@ Partial Public Class Outladdin
                 End If
             End If
 
-            If myType = 5 Then
+            If myType = OlSaveAsType.olHTML Then
                 bodyfmt = OutlItem.BodyFormat
                 If bodyfmt <> 2 Then
                     ' BodyFormat 2 is HTML. The format is switched only for the SaveAs call and

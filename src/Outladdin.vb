@@ -89,7 +89,7 @@ Partial Public Class Outladdin
         ConfigFrm.ConfigFrm_Load(Me, System.EventArgs.Empty)
         ReadIni()
 
-        strAddinLocation = GetKeyValueEx(&H80000000, "CLSID\{C7C749D6-3514-4FF2-9B4C-15A3B6D7DB27}\InprocServer32", "CodeBase").ToString
+        strAddinLocation = GetKeyValueEx(HKEY_CLASSES_ROOT, "CLSID\{C7C749D6-3514-4FF2-9B4C-15A3B6D7DB27}\InprocServer32", "CodeBase").ToString
         If UCase(Left(strAddinLocation, 8)) = "FILE:///" Then strAddinLocation = Mid(strAddinLocation, 9)
 
         objVer = Diagnostics.FileVersionInfo.GetVersionInfo(strAddinLocation)
