@@ -601,7 +601,7 @@ Friend Class ConfigFrm
     End If
   End Sub
 
-  Private Sub OwnIndex_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyNameIndex.CheckStateChanged
+  Private Sub MyNameIndex_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyNameIndex.CheckStateChanged
   End Sub
 
   Private Sub RegAndOwnIndex_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)

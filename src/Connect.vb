@@ -19,7 +19,7 @@ Implements IRibbonExtensibility
 
 Private applicationObject As Object
 Private addInInstance As Object
-Private X As New Outladdin
+Private outlookAddin As New Outladdin
 
 
 Public Sub New()
@@ -34,7 +34,7 @@ End Sub
 Public Sub OnStartupComplete(ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnStartupComplete
     ' OnConnection has already set applicationObject, because Outlook calls it before
     ' OnStartupComplete.
-    X.init(applicationObject)
+    outlookAddin.init(applicationObject)
 
     Dim file As System.IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "test.txt"), True)
     file.AutoFlush = True
@@ -45,7 +45,7 @@ End Sub
 
 Public Sub OnDisconnection(ByVal RemoveMode As Extensibility.ext_DisconnectMode, ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnDisconnection
     ' Passes the same application object that init received at startup.
-    X.uninit(applicationObject)
+    outlookAddin.uninit(applicationObject)
 End Sub
 
 Public Sub OnConnection(ByVal application As Object, ByVal connectMode As Extensibility.ext_ConnectMode, ByVal addInInst As Object, ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnConnection
@@ -175,18 +175,18 @@ As IPictureDisp
 End Function
 
 Public Sub ShowConfigDlg(ByVal Control As Microsoft.Office.Core.IRibbonControl)
-    X.objConfigButton_Click(True)
+    outlookAddin.objConfigButton_Click(True)
 End Sub
 
 Public Sub AutoTransfer(ByVal Control As Microsoft.Office.Core.IRibbonControl)
-    X.objAutoSaveButton_Click(True)
+    outlookAddin.objAutoSaveButton_Click(True)
 End Sub
 
 Public Sub ArchivTransfer(ByVal Control As Microsoft.Office.Core.IRibbonControl)
-    X.objCBButton_Click(True)
+    outlookAddin.objCBButton_Click(True)
 End Sub
 Public Sub StartSearch(ByVal Control As Microsoft.Office.Core.IRibbonControl)
-    X.objSearchButton_Click(True)
+    outlookAddin.objSearchButton_Click(True)
 End Sub
 
 #End Region

@@ -67,10 +67,10 @@ Partial Public Class Outladdin
          End If
       End If
 		
-      Dim nKeys As Integer
-      nKeys = myObsalin.SelectView(0)
+      Dim ObsalinView As Integer
+      ObsalinView = myObsalin.SelectView(0)
       ' A negative view result is handled like a missing active user.
-      If nKeys < 0 Then
+      If ObsalinView < 0 Then
          Dim msgboxResult As Integer
          If (bDebugMode) Then dfile.WriteLine("No view select")
          msgboxResult = MsgBox(OL_ObsalinNotActivate & vbNewLine & OL_QuestionMsg, MsgBoxStyle.OkCancel Or CType(&H40000, MsgBoxStyle), OL_TransferDlgTitle)
@@ -117,8 +117,8 @@ Partial Public Class Outladdin
             ' Linking back to the current entry is only tried for this product, version and tree
             ' start "*". Otherwise the plain tree dialog is used.
             If (ELOproduct = "ELOprofessional") And (myObsalin.Version >= 400243) And (sTreeViewStart = "*") Then
-               nKeys = myObsalin.SelectView(0)
-               If (nKeys = 1 Or nKeys = 2 Or nKeys = 4) Then
+               ObsalinView = myObsalin.SelectView(0)
+               If (ObsalinView = 1 Or ObsalinView = 2 Or ObsalinView = 4) Then
                   ObjId = myObsalin.GetEntryId(-1)
                   If (ObjId > 0) Then
                      ' SaveObject(1) and SaveObject(2) bracket PrepareObjectEx and are kept

@@ -15,9 +15,9 @@ Partial Public Class Outladdin
         ' The function always returns Nothing, so callers get no success or failure result.
         ReadIni = Nothing
 
-        Dim Pos As Integer
+        Dim LanguageId As Integer
         Dim Language As String
-        Dim S2 As String
+        Dim IniFile As String
         Dim ProgID As String
         Dim KeyOfficeWow As String
         Dim KeyProfessionalWow As String
@@ -48,8 +48,8 @@ Partial Public Class Outladdin
         ' And 1023 keeps the low 10 bits of the install LCID, the primary language, so every
         ' regional variant maps to one case. For example, &H407 (German, Germany) and &H807
         ' (German, Switzerland) both give 7. An unlisted language keeps the ENGLISH default.
-        Pos = objOutlook.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDInstall) And 1023
-        Select Case Pos
+        LanguageId = objOutlook.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDInstall) And 1023
+        Select Case LanguageId
             Case &H7         ' German
                 If bDebugMode Then dfile.WriteLine("Language = German")
                 Language = "GERMAN"
@@ -110,23 +110,21 @@ Partial Public Class Outladdin
         If bDebugMode Then dfile.WriteLine("Try to get ClientPath from " & KeyProfessionalWow)
         ' The ELOprofessional client path is tried first. The ELOoffice path is used only when
         ' that lookup returns an empty string.
-        S2 = GetKeyValueEx(HKEY_LOCAL_MACHINE, KeyProfessionalWow, "ClientPath")
-        If S2 = "" Then
+        IniFile = GetKeyValueEx(HKEY_LOCAL_MACHINE, KeyProfessionalWow, "ClientPath")
+        If IniFile = "" Then
             If bDebugMode Then dfile.WriteLine("No entry found for ELOprofessional")
             If bDebugMode Then dfile.WriteLine("Try to get ClientPath from " & KeyOfficeWow)
-            S2 = GetKeyValueEx(HKEY_LOCAL_MACHINE, KeyOfficeWow, "ClientPath")
+            IniFile = GetKeyValueEx(HKEY_LOCAL_MACHINE, KeyOfficeWow, "ClientPath")
         End If
 
-        If bDebugMode Then dfile.WriteLine("ClientPath=" & S2)
+        If bDebugMode Then dfile.WriteLine("ClientPath=" & IniFile)
 
-        tmp = Space(1024)
-
-        If bDebugMode Then dfile.WriteLine("sTmp = " & S2)
+        If bDebugMode Then dfile.WriteLine("sTmp = " & IniFile)
 
         ' ClientPath is joined directly to the file name, so the stored path must end with a
         ' backslash. If both lookups return an empty string, the file name is used on its own.
-        S2 = S2 & "ObsalinMakro.ini"
-        If bDebugMode Then dfile.WriteLine("IniFile: " & S2)
+        IniFile = IniFile & "ObsalinMakro.ini"
+        If bDebugMode Then dfile.WriteLine("IniFile: " & IniFile)
 
         ' Now.ToOADate() counts days, so the gap between the start and end lines times 86400 gives
         ' seconds. A difference of 0.0000116 is about one second.
@@ -137,31 +135,31 @@ Partial Public Class Outladdin
         tmp = Language
         Language = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\Macros", "Language")
         If Language = "" Then
-            OBSALINReadBigIni(S2, "System", "Language", Language)
+            OBSALINReadBigIni(IniFile, "System", "Language", Language)
         End If
         If Language = "" Then Language = tmp
         If bDebugMode Then dfile.WriteLine("Language = " & Language)
         ' Prefer and TreeViewStart come from the System section, so they do not depend on the
         ' chosen language.
-        OBSALINReadBigIni(S2, "System", "Prefer", ObsalinTitle)
+        OBSALINReadBigIni(IniFile, "System", "Prefer", ObsalinTitle)
         If bDebugMode Then dfile.WriteLine("Prefer = " & ObsalinTitle)
-        OBSALINReadBigIni(S2, "System", "TreeViewStart", sTreeViewStart)
+        OBSALINReadBigIni(IniFile, "System", "TreeViewStart", sTreeViewStart)
         If bDebugMode Then dfile.WriteLine("TreeViewStart " & sTreeViewStart)
 
         Dim sTmp As String
         ' Texts come from the INI section named by Language. Section names must match the Language
         ' strings exactly, such as "GERMAN" or "ENGLISH", or the value stored in the registry.
-        OBSALINReadBigIni(S2, Language, "OL_DlgConfigTitle", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgConfigTitle", sTmp)
         ConfigFrm.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgConfigCheckBoxTxt", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgConfigCheckBoxTxt", sTmp)
         ConfigFrm.AutoTransfer.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgNote", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgNote", sTmp)
         ConfigFrm.Note.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_CheckArchive", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_CheckArchive", sTmp)
         ConfigFrm.CheckArchive.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_GetArchiveName", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_GetArchiveName", sTmp)
         ConfigFrm.GetArchiveName.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_WrongArchive", OL_WrongArchive)
+        OBSALINReadBigIni(IniFile, Language, "OL_WrongArchive", OL_WrongArchive)
 
         Dim b As String
         b = ""
@@ -195,7 +193,7 @@ Partial Public Class Outladdin
         If b = "" Then
             b = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
             If b = "" Then
-                OBSALINReadBigIni(S2, Language, "OL_InboxDefault", sTmp)
+                OBSALINReadBigIni(IniFile, Language, "OL_InboxDefault", sTmp)
                 ConfigFrm.AutoSaveBtnTarget.Text = sTmp
             End If
         End If
@@ -204,7 +202,7 @@ Partial Public Class Outladdin
         If b = "" Then
             b = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "AutoSendTarget")
             If b = "" Then
-                OBSALINReadBigIni(S2, Language, "OL_OutboxDefault", sTmp)
+                OBSALINReadBigIni(IniFile, Language, "OL_OutboxDefault", sTmp)
                 ConfigFrm.AutoSendTarget.Text = sTmp
             End If
         End If
@@ -215,7 +213,7 @@ Partial Public Class Outladdin
         If b = "" Then
             b = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\WoW6432Node\OBSALIN Digital\ELOoutl", "AutoSaveBtnTargetSended")
             If b = "" Then
-                OBSALINReadBigIni(S2, Language, "OL_OutboxDefault", sTmp)
+                OBSALINReadBigIni(IniFile, Language, "OL_OutboxDefault", sTmp)
                 ConfigFrm.AutoSaveBtnTargetSended.Text = sTmp
             End If
         End If
@@ -347,189 +345,189 @@ Partial Public Class Outladdin
         End If
 
 
-        OBSALINReadBigIni(S2, Language, "OL_ObsalinObjTypeMail", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_ObsalinObjTypeMail", sTmp)
         ConfigFrm.ObsalinObjTypeMail.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_AutoSaveBtnTargetTxt", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_AutoSaveBtnTargetTxt", sTmp)
         ConfigFrm.AutoSaveBtnTargetTxt.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_AutoSavePrefixTxt", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_AutoSavePrefixTxt", sTmp)
         ConfigFrm.cbAutoSavePrefix.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_SavedPrefixTxt", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_SavedPrefixTxt", sTmp)
         ConfigFrm.cbSavedPrefix.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_IgnoreAdditionalRecipients", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_IgnoreAdditionalRecipients", sTmp)
         ConfigFrm.IgnoreAdditionalRecipients.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_AutoSendTargetTxt", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_AutoSendTargetTxt", sTmp)
         ConfigFrm.AutoSendTargetTxt.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgConfigMsg", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgConfigMsg", sTmp)
         ConfigFrm.Label1.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgConfigBtnTxt", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgConfigBtnTxt", sTmp)
         ' The same OL_DlgConfigBtnTxt text labels both the config OK button and the colour
         ' dialog's button.
         ConfigFrm.OKButton.Text = sTmp
         ColorDlg.Command1.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgOwnIndex", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgOwnIndex", sTmp)
         ConfigFrm.OwnIndex.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgAutoSendShowDialog", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgAutoSendShowDialog", sTmp)
         ConfigFrm.AutoSendShowDialog.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "DlgShowEditObject", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "DlgShowEditObject", sTmp)
         ConfigFrm.ShowEditObject.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_RegAndOwnIndex", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_RegAndOwnIndex", sTmp)
         ConfigFrm.RegAndOwnIndex.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_MyNameIndex", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_MyNameIndex", sTmp)
         ConfigFrm.MyNameIndex.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_NoDocLevel", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_NoDocLevel", sTmp)
         ConfigFrm.NotDocLevel.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgQueryDest", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgQueryDest", sTmp)
         ConfigFrm.ManualTarget.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgDeleteSavedDocuments", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgDeleteSavedDocuments", sTmp)
         ConfigFrm.DeleteSavedDocuments.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgSavDocMode", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgSavDocMode", sTmp)
         ' Tab pages are addressed by position 0 to 3, so the order of the texts must follow the
         ' tab order of TabStrip1. With fewer than four pages, this indexing throws
         ' ArgumentOutOfRangeException.
         ConfigFrm.TabStrip1.TabPages(0).Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_Options", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_Options", sTmp)
         ConfigFrm.TabStrip1.TabPages(1).Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_AutoTransfer", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_AutoTransfer", sTmp)
         ConfigFrm.TabStrip1.TabPages(2).Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_Extra", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_Extra", sTmp)
         ConfigFrm.TabStrip1.TabPages(3).Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_GrafikAttAsAtt", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_GrafikAttAsAtt", sTmp)
         ConfigFrm.PrinterAndFileAtt.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_PrinterAndAtt", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_PrinterAndAtt", sTmp)
         ConfigFrm.PrinterAndAtt.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_UsePrinter", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_UsePrinter", sTmp)
         ConfigFrm.UsePrinter.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgMsgFormat", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgMsgFormat", sTmp)
         ConfigFrm.MsgFormat.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgTxtFormat", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgTxtFormat", sTmp)
         ConfigFrm.TxtFormat.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgAttAsSingle", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgAttAsSingle", sTmp)
         ConfigFrm.AttAsSingle.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgOnlyAtt", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgOnlyAtt", sTmp)
         ConfigFrm.OnlyAtt.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_ShowIndexForm", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_ShowIndexForm", sTmp)
         ConfigFrm.ShowIndexForm.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_ShowSuccessMsg", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_ShowSuccessMsg", sTmp)
         ConfigFrm.ShowSuccessMsg.Text = sTmp
         ' Some keys, such as DebugMode, ObjShortWithA, GotoId and DlgShowEditObject, have no OL_
         ' prefix. Keys are looked up exactly as written.
-        OBSALINReadBigIni(S2, Language, "DebugMode", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "DebugMode", sTmp)
         ConfigFrm.DebugMode.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "ObjShortWithA", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "ObjShortWithA", sTmp)
         ConfigFrm.ObjShortWithA.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_OnlyMailbox", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_OnlyMailbox", sTmp)
         ConfigFrm.OnlyMailbox.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "GotoId", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "GotoId", sTmp)
         ConfigFrm.GotoId.Text = sTmp
-        OBSALINReadBigIni(S2, Language, "OL_DlgMsgAttasDocs", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgMsgAttasDocs", sTmp)
         ConfigFrm.MsgFormatAttAsDocs.Text = sTmp
 
         ' Added Change of Button CaptionText in Extended Options
-        OBSALINReadBigIni(S2, Language, "OL_DlgMsgAttasAtt", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_DlgMsgAttasAtt", sTmp)
         ConfigFrm.DlgMsgAttasAtt.Text = sTmp
 
         ' Added Change of InfoText on Extended Options 
-        OBSALINReadBigIni(S2, Language, "OL_AutoSaveBtnTargetTxtSended", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "OL_AutoSaveBtnTargetTxtSended", sTmp)
         ConfigFrm.AutoSaveBtnTargetTxtSended.Text = sTmp
 
         ' Added Change of TextColor Caption of Config  
-        OBSALINReadBigIni(S2, Language, "TxtColor", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "TxtColor", sTmp)
         ConfigFrm.ColorTxt.Text = sTmp
         ColorDlg.Text = sTmp
 
         'OBSALIN Archive Success-Msg
-        OBSALINReadBigIni(S2, Language, "TransferSucceeded", sTmp)
+        OBSALINReadBigIni(IniFile, Language, "TransferSucceeded", sTmp)
         ShowMsg.msg.Text = sTmp
 
         'AutoSend Dialog
-        OBSALINReadBigIni(S2, Language, "TransferOptions", AutoSendDlgTitle)
+        OBSALINReadBigIni(IniFile, Language, "TransferOptions", AutoSendDlgTitle)
         AutoSendDialog.Text = AutoSendDlgTitle
         ' OL_AutoTransfer also names tab page 2 above, so one INI entry feeds both texts.
-        OBSALINReadBigIni(S2, Language, "OL_AutoTransfer", AutoSendDlgAutoTarget)
+        OBSALINReadBigIni(IniFile, Language, "OL_AutoTransfer", AutoSendDlgAutoTarget)
         AutoSendDialog.AutoTarget.Text = AutoSendDlgAutoTarget
-        OBSALINReadBigIni(S2, Language, "TransferManually", AutoSendDlgManualTarget)
+        OBSALINReadBigIni(IniFile, Language, "TransferManually", AutoSendDlgManualTarget)
         AutoSendDialog.ManualTarget.Text = AutoSendDlgManualTarget
-        OBSALINReadBigIni(S2, Language, "TxtCancel", AutoSendDlgCanceled)
+        OBSALINReadBigIni(IniFile, Language, "TxtCancel", AutoSendDlgCanceled)
         AutoSendDialog.CancelBtn.Text = AutoSendDlgCanceled
-        OBSALINReadBigIni(S2, Language, "OL_NoTransfer", AutoSendDlgNoTransfer)
+        OBSALINReadBigIni(IniFile, Language, "OL_NoTransfer", AutoSendDlgNoTransfer)
         AutoSendDialog.NoTransfer.Text = AutoSendDlgNoTransfer
 
-        OBSALINReadBigIni(S2, Language, "ErrTransferToMailbox", OL_ErrorMoveToMailbox)
+        OBSALINReadBigIni(IniFile, Language, "ErrTransferToMailbox", OL_ErrorMoveToMailbox)
 
-        OBSALINReadBigIni(S2, Language, "OL_PostAusgangNotExists", OL_PostAusgangNotExists)
+        OBSALINReadBigIni(IniFile, Language, "OL_PostAusgangNotExists", OL_PostAusgangNotExists)
 
-        OBSALINReadBigIni(S2, Language, "OL_ErrorCreateIndex", OL_ErrorCreateIndex)
-        OBSALINReadBigIni(S2, Language, "OL_PrefixCheckOn", OL_PrefixCheckOn)
-        OBSALINReadBigIni(S2, Language, "OL_SelectIndex1", OL_SelectIndex1)
+        OBSALINReadBigIni(IniFile, Language, "OL_ErrorCreateIndex", OL_ErrorCreateIndex)
+        OBSALINReadBigIni(IniFile, Language, "OL_PrefixCheckOn", OL_PrefixCheckOn)
+        OBSALINReadBigIni(IniFile, Language, "OL_SelectIndex1", OL_SelectIndex1)
         ' The ErrNotAllowed entry, not an OL_ key, fills OL_SelectIndex2.
-        OBSALINReadBigIni(S2, Language, "ErrNotAllowed", OL_SelectIndex2)
-        OBSALINReadBigIni(S2, Language, "OL_SelectIndex3", OL_SelectIndex3)
-        OBSALINReadBigIni(S2, Language, "OL_TransferDlgTitle", OL_TransferDlgTitle)
+        OBSALINReadBigIni(IniFile, Language, "ErrNotAllowed", OL_SelectIndex2)
+        OBSALINReadBigIni(IniFile, Language, "OL_SelectIndex3", OL_SelectIndex3)
+        OBSALINReadBigIni(IniFile, Language, "OL_TransferDlgTitle", OL_TransferDlgTitle)
         ' The ObsalinActive entry fills both OL_StartOBSALIN and OL_ObsalinNotActivate further
         ' down.
-        OBSALINReadBigIni(S2, Language, "ObsalinActive", OL_StartOBSALIN)
+        OBSALINReadBigIni(IniFile, Language, "ObsalinActive", OL_StartOBSALIN)
         ConfigFrm.ObsalinNotActive.Text = OL_StartOBSALIN
-        OBSALINReadBigIni(S2, Language, "Error", OL_Error)
-        OBSALINReadBigIni(S2, Language, "ErrTransferToArchive", OL_TransferToArchive)
-        OBSALINReadBigIni(S2, Language, "ObsalinActive", OL_ObsalinNotActivate)
-        OBSALINReadBigIni(S2, Language, "OL_QuestionMsg", OL_QuestionMsg)
-        OBSALINReadBigIni(S2, Language, "OL_From", OL_From)
-        OBSALINReadBigIni(S2, Language, "OL_Send", OL_Send)
-        OBSALINReadBigIni(S2, Language, "OL_To", OL_To)
-        OBSALINReadBigIni(S2, Language, "ErrSetAttrib", sErrSetAttrib)
-        OBSALINReadBigIni(S2, Language, "OL_CC", OL_CC)
-        OBSALINReadBigIni(S2, Language, "TooMuchSelected", sTooMuchSelected)
-        OBSALINReadBigIni(S2, Language, "OL_Subject", OL_Subject)
-        OBSALINReadBigIni(S2, Language, "OL_ObsalinConfig", OL_ObsalinConfig)
-        OBSALINReadBigIni(S2, Language, "OL_ObsalinConfigSettings", OL_ObsalinConfigSettings)
-        OBSALINReadBigIni(S2, Language, "OL_ObsalinArchive", OL_ObsalinArchive)
-        OBSALINReadBigIni(S2, Language, "OL_ObsalinTransfer", OL_ObsalinTransfer)
-        OBSALINReadBigIni(S2, Language, "OL_ObsalinArchiveTransfer", OL_ObsalinArchiveTransfer)
-        OBSALINReadBigIni(S2, Language, "OL_MailboxOut", OL_MailboxOut)
-        OBSALINReadBigIni(S2, Language, "SelectedEntries", sSelectedEntries)
-        OBSALINReadBigIni(S2, Language, "ErrDelete", sErrDelete)
-        OBSALINReadBigIni(S2, Language, "OL_MailboxAdministration", OL_MailboxAdministration)
-        OBSALINReadBigIni(S2, Language, "OL_ErrorCreateEmailFolder", OL_ErrorCreateEmailFolder)
+        OBSALINReadBigIni(IniFile, Language, "Error", OL_Error)
+        OBSALINReadBigIni(IniFile, Language, "ErrTransferToArchive", OL_TransferToArchive)
+        OBSALINReadBigIni(IniFile, Language, "ObsalinActive", OL_ObsalinNotActivate)
+        OBSALINReadBigIni(IniFile, Language, "OL_QuestionMsg", OL_QuestionMsg)
+        OBSALINReadBigIni(IniFile, Language, "OL_From", OL_From)
+        OBSALINReadBigIni(IniFile, Language, "OL_Send", OL_Send)
+        OBSALINReadBigIni(IniFile, Language, "OL_To", OL_To)
+        OBSALINReadBigIni(IniFile, Language, "ErrSetAttrib", sErrSetAttrib)
+        OBSALINReadBigIni(IniFile, Language, "OL_CC", OL_CC)
+        OBSALINReadBigIni(IniFile, Language, "TooMuchSelected", sTooMuchSelected)
+        OBSALINReadBigIni(IniFile, Language, "OL_Subject", OL_Subject)
+        OBSALINReadBigIni(IniFile, Language, "OL_ObsalinConfig", OL_ObsalinConfig)
+        OBSALINReadBigIni(IniFile, Language, "OL_ObsalinConfigSettings", OL_ObsalinConfigSettings)
+        OBSALINReadBigIni(IniFile, Language, "OL_ObsalinArchive", OL_ObsalinArchive)
+        OBSALINReadBigIni(IniFile, Language, "OL_ObsalinTransfer", OL_ObsalinTransfer)
+        OBSALINReadBigIni(IniFile, Language, "OL_ObsalinArchiveTransfer", OL_ObsalinArchiveTransfer)
+        OBSALINReadBigIni(IniFile, Language, "OL_MailboxOut", OL_MailboxOut)
+        OBSALINReadBigIni(IniFile, Language, "SelectedEntries", sSelectedEntries)
+        OBSALINReadBigIni(IniFile, Language, "ErrDelete", sErrDelete)
+        OBSALINReadBigIni(IniFile, Language, "OL_MailboxAdministration", OL_MailboxAdministration)
+        OBSALINReadBigIni(IniFile, Language, "OL_ErrorCreateEmailFolder", OL_ErrorCreateEmailFolder)
 
-        OBSALINReadBigIni(S2, Language, "OL_ErrorCreateUserFolder", OL_ErrorCreateUserFolder)
+        OBSALINReadBigIni(IniFile, Language, "OL_ErrorCreateUserFolder", OL_ErrorCreateUserFolder)
 
 
-        OBSALINReadBigIni(S2, Language, "OL_ErrorCreateIndexX", OL_ErrorCreateIndexX)
-        OBSALINReadBigIni(S2, Language, "OL_ERRORDocumentExists", OL_ErrorDocumentExists)
-        OBSALINReadBigIni(S2, Language, "OL_MailSave", OL_MailSave)
-        OBSALINReadBigIni(S2, Language, "OL_WithoutName", OL_WithoutName)
-        OBSALINReadBigIni(S2, Language, "OL_PrtTimeOut", OL_PrtTimeOut)
-        OBSALINReadBigIni(S2, Language, "OL_OnlyForWinNT", OL_OnlyForWinNT)
-        OBSALINReadBigIni(S2, Language, "OL_PrintDirNotEmpty", OL_PrintDirNotEmpty)
-        OBSALINReadBigIni(S2, Language, "ObsalinSearch", OL_ObsalinSearch)
-        OBSALINReadBigIni(S2, Language, "NothingFound", sNothingFound)
-        OBSALINReadBigIni(S2, Language, "DlgActive", sDlgActive)
-        OBSALINReadBigIni(S2, Language, "OL_AskToDelete", OL_AskToDelete)
-        OBSALINReadBigIni(S2, Language, "OL_ErrWrongConditions", ErrWrongConditions)
-        OBSALINReadBigIni(S2, Language, "ErrNoSystemAccess", ErrNoSystemAccess)
+        OBSALINReadBigIni(IniFile, Language, "OL_ErrorCreateIndexX", OL_ErrorCreateIndexX)
+        OBSALINReadBigIni(IniFile, Language, "OL_ERRORDocumentExists", OL_ErrorDocumentExists)
+        OBSALINReadBigIni(IniFile, Language, "OL_MailSave", OL_MailSave)
+        OBSALINReadBigIni(IniFile, Language, "OL_WithoutName", OL_WithoutName)
+        OBSALINReadBigIni(IniFile, Language, "OL_PrtTimeOut", OL_PrtTimeOut)
+        OBSALINReadBigIni(IniFile, Language, "OL_OnlyForWinNT", OL_OnlyForWinNT)
+        OBSALINReadBigIni(IniFile, Language, "OL_PrintDirNotEmpty", OL_PrintDirNotEmpty)
+        OBSALINReadBigIni(IniFile, Language, "ObsalinSearch", OL_ObsalinSearch)
+        OBSALINReadBigIni(IniFile, Language, "NothingFound", sNothingFound)
+        OBSALINReadBigIni(IniFile, Language, "DlgActive", sDlgActive)
+        OBSALINReadBigIni(IniFile, Language, "OL_AskToDelete", OL_AskToDelete)
+        OBSALINReadBigIni(IniFile, Language, "OL_ErrWrongConditions", ErrWrongConditions)
+        OBSALINReadBigIni(IniFile, Language, "ErrNoSystemAccess", ErrNoSystemAccess)
 
-        OBSALINReadBigIni(S2, Language, "CollectSelectedEntries", CollectSelectedEntries)
-        OBSALINReadBigIni(S2, Language, "OL_ReadMail", OL_ReadMail)
-        OBSALINReadBigIni(S2, Language, "UnKnown", UnKnown)
-        OBSALINReadBigIni(S2, Language, "OL_SaveEmail", OL_SaveEmail)
-        OBSALINReadBigIni(S2, Language, "OL_TransferMsg", OL_TransferMsg)
-        OBSALINReadBigIni(S2, Language, "ContactMask", ContactMask)
-        OBSALINReadBigIni(S2, Language, "NoSubject", NoSubject)
-        OBSALINReadBigIni(S2, Language, "MoreText", MoreText)
-        OBSALINReadBigIni(S2, Language, "AutomaticTransfer", AutomaticTransfer)
-        OBSALINReadBigIni(S2, Language, "NoRightToWrite1", NoRightToWrite1)
-        OBSALINReadBigIni(S2, Language, "NoRightToWrite2", NoRightToWrite2)
-        OBSALINReadBigIni(S2, Language, "NoObsalinTarget", NoObsalinTarget)
-        OBSALINReadBigIni(S2, Language, "ErrorSaveAs", sErrSaveAs)
+        OBSALINReadBigIni(IniFile, Language, "CollectSelectedEntries", CollectSelectedEntries)
+        OBSALINReadBigIni(IniFile, Language, "OL_ReadMail", OL_ReadMail)
+        OBSALINReadBigIni(IniFile, Language, "UnKnown", UnKnown)
+        OBSALINReadBigIni(IniFile, Language, "OL_SaveEmail", OL_SaveEmail)
+        OBSALINReadBigIni(IniFile, Language, "OL_TransferMsg", OL_TransferMsg)
+        OBSALINReadBigIni(IniFile, Language, "ContactMask", ContactMask)
+        OBSALINReadBigIni(IniFile, Language, "NoSubject", NoSubject)
+        OBSALINReadBigIni(IniFile, Language, "MoreText", MoreText)
+        OBSALINReadBigIni(IniFile, Language, "AutomaticTransfer", AutomaticTransfer)
+        OBSALINReadBigIni(IniFile, Language, "NoRightToWrite1", NoRightToWrite1)
+        OBSALINReadBigIni(IniFile, Language, "NoRightToWrite2", NoRightToWrite2)
+        OBSALINReadBigIni(IniFile, Language, "NoObsalinTarget", NoObsalinTarget)
+        OBSALINReadBigIni(IniFile, Language, "ErrorSaveAs", sErrSaveAs)
 
-        OBSALINReadBigIni(S2, Language, "OL_NoCdoInstalled", sOL_NoCdoInstalled)
+        OBSALINReadBigIni(IniFile, Language, "OL_NoCdoInstalled", sOL_NoCdoInstalled)
 
-        OBSALINReadBigIni(S2, Language, "OL_TooMuchRecipients", sTooMuchRecipients)
+        OBSALINReadBigIni(IniFile, Language, "OL_TooMuchRecipients", sTooMuchRecipients)
 
         If bDebugMode Then dfile.WriteLine(Str(Now.ToOADate()) & " End read Bigini")
 
         If bDebugMode Then
-            dfile.WriteLine("IniFile: " & S2)
+            dfile.WriteLine("IniFile: " & IniFile)
             dfile.WriteLine("Language: " & Language)
             dfile.WriteLine("Title: " & ObsalinTitle)
             dfile.WriteLine("OL_DlgConfigTitle: " & sTmp)

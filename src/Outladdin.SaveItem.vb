@@ -41,7 +41,7 @@ Partial Public Class Outladdin
         Dim bodyfmt As Integer
         Dim MyGuid As String
         Dim myValue As String
-        Dim MyInsertSafeReplica As String
+        Dim myPropName As String
         Dim MyDestArchive1 As String
         Dim myFileName As String
         Dim myTime As Object
@@ -266,7 +266,7 @@ Partial Public Class Outladdin
                 myObsalin.SetObjAttrib(myIndexId, ObsalinName)
             Else
                 If bDebugMode Then dfile.WriteLine("SetObjAttrib 1=Sendername=" + OutlItem.SenderName.ToString)
-                myObsalin.SetObjAttrib(Val(myIndexId), OutlItem.SenderName.ToString)
+                myObsalin.SetObjAttrib(myIndexId, OutlItem.SenderName.ToString)
 
                 If MaskFieldSmtpSender <> "" Then
                     myObsalin.SetObjAttrib(Val(MaskFieldSmtpSender), GetSmtpAddressForSender(OutlItem))
@@ -489,11 +489,11 @@ Partial Public Class Outladdin
                                                 ' This is a MAPI named string property addressed by
                                                 ' its DASL name through PropertyAccessor. Its value
                                                 ' has the form "0~time~guid".
-                                                MyInsertSafeReplica = "http://schemas.microsoft.com/mapi/string/{00020329-0000-0000-C000-000000000046}/ObsalinArchived"
+                                                myPropName = "http://schemas.microsoft.com/mapi/string/{00020329-0000-0000-C000-000000000046}/ObsalinArchived"
                                                 myValue = "0~" & GetTimeStr() & "~" & MyGuid
 
                                                 myField = OutlItem.PropertyAccessor
-                                                myField.SetProperty(MyInsertSafeReplica, myValue)
+                                                myField.SetProperty(myPropName, myValue)
 
                                                 If bDebugMode Then dfile.WriteLine("Written: " & myValue)
 
@@ -538,11 +538,11 @@ Partial Public Class Outladdin
                                                 MyGuid = myObsalin.GetGuidFromObj(ID)
                                                 If bDebugMode Then dfile.WriteLine("Obsalin guid=" & MyGuid)
 
-                                                MyInsertSafeReplica = "http://schemas.microsoft.com/mapi/string/{00020329-0000-0000-C000-000000000046}/ObsalinArchived"
+                                                myPropName = "http://schemas.microsoft.com/mapi/string/{00020329-0000-0000-C000-000000000046}/ObsalinArchived"
                                                 myValue = "0~" & GetTimeStr() & "~" & MyGuid
 
                                                 myField = OutlItem.PropertyAccessor
-                                                myField.SetProperty(MyInsertSafeReplica, myValue)
+                                                myField.SetProperty(myPropName, myValue)
                                                 If bDebugMode Then dfile.WriteLine("Written: " & myValue)
 
                                                 OutlItem.Save()
