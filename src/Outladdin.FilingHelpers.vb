@@ -106,12 +106,12 @@ Partial Public Class Outladdin
         If bDebugMode Then dfile.WriteLine("Function CreateDestParent")
         Dim myDocId As Object
         Dim mySearchDest As Object
-        Dim myNewId, mySearchId, myTmp As Object
+        Dim myLevel, mySearchId, myTmp As Object
         Dim myTmpMaskNo As String
-        Dim myDestArray As String
+        Dim myDestPath As String
         Dim myDestSplit As Object
         Dim myNewMaskNo As Object
-        Dim myErrorLevel As Integer
+        Dim myObjTypeEx As Integer
         Dim myDelim As String
 
         ' Quotes and angle brackets are stripped first so the first character taken below is a
@@ -125,33 +125,33 @@ Partial Public Class Outladdin
             ' The sent folder is told apart by display name only, and only the first selected item
             ' is checked, so at least one item must be selected.
             If objNS.GetDefaultFolder(OlDefaultFolders.olFolderSentMail).Name = objExpl.Selection(1).Parent.Name Then
-                myDestArray = Replace(ConfigFrm.AutoSaveBtnTargetSended.Text, ";", myDelim)
+                myDestPath = Replace(ConfigFrm.AutoSaveBtnTargetSended.Text, ";", myDelim)
             Else
-                myDestArray = Replace(ConfigFrm.AutoSaveBtnTarget.Text, ";", myDelim)
+                myDestPath = Replace(ConfigFrm.AutoSaveBtnTarget.Text, ";", myDelim)
             End If
         Else
-            myDestArray = Replace(ConfigFrm.AutoSendTarget.Text, ";", myDelim)
+            myDestPath = Replace(ConfigFrm.AutoSendTarget.Text, ";", myDelim)
         End If
         ' The leading delimiter makes element 0 of the later Split empty, which is why the level
         ' loop starts at 1.
-        myDestArray = myDelim & myDestArray
+        myDestPath = myDelim & myDestPath
         If ConfigFrm.MyNameIndex.CheckState = CheckState.Checked Then
-            myDestArray = myDestArray & myDelim & myObsalinName
+            myDestPath = myDestPath & myDelim & myObsalinName
         End If
         If ConfigFrm.RegAndOwnIndex.CheckState = CheckState.Checked Then
-            myDestArray = myDestArray & myDelim & Left(myObsalinDest, 1)
+            myDestPath = myDestPath & myDelim & Left(myObsalinDest, 1)
         End If
-        If bDebugMode Then dfile.WriteLine("Destination=" & myDestArray)
-        mySearchId = myObsalin.LookupIndex(myDestArray)
+        If bDebugMode Then dfile.WriteLine("Destination=" & myDestPath)
+        mySearchId = myObsalin.LookupIndex(myDestPath)
         If mySearchId < 1 Then
             If bDebugMode Then dfile.WriteLine("Destination not found, create it")
-            myDestSplit = Split(myDestArray, myDelim)
-            myNewId = 1
+            myDestSplit = Split(myDestPath, myDelim)
+            myLevel = 1
             mySearchId = 1
             ' Each level is looked up as delim#parentId delim name, starting under id 1; a missing
             ' level is created and becomes the parent of the next.
-            Do While myNewId <= UBound(myDestSplit)
-                mySearchDest = myDelim & "#" & mySearchId & myDelim & myDestSplit(myNewId)
+            Do While myLevel <= UBound(myDestSplit)
+                mySearchDest = myDelim & "#" & mySearchId & myDelim & myDestSplit(myLevel)
                 myDocId = myObsalin.LookupIndex(mySearchDest)
                 If myDocId > 1 Then
                     mySearchId = myDocId
@@ -161,31 +161,31 @@ Partial Public Class Outladdin
                     Else
                         myNewMaskNo = CShort(myObsalin.QueryOption(13))
                     End If
-                    myObsalin.PrepareObjectEx(0, myNewId, myNewMaskNo) ' Prepare a new Registry
-                    myObsalin.ObjShort = myDestSplit(myNewId)
+                    myObsalin.PrepareObjectEx(0, myLevel, myNewMaskNo) ' Prepare a new Registry
+                    myObsalin.ObjShort = myDestSplit(myLevel)
                     myObsalin.ObjIndex = "#" & mySearchId
                     myObsalin.UpdateObject() ' Register creation
                     mySearchId = myObsalin.GetEntryId(-2)
                 End If
-                myNewId = myNewId + 1
+                myLevel = myLevel + 1
             Loop
         Else
             ' SaveObject(1) is always paired with SaveObject(2) before any exit, including the
             ' error return.
             myObsalin.SaveObject(1)
             If bDebugMode Then dfile.WriteLine("Call PrepareObjectEx with ObjId")
-            myErrorLevel = myObsalin.PrepareObjectEx(mySearchId, 0, 0)
-            myErrorLevel = myObsalin.ObjTypeEx
+            myObjTypeEx = myObsalin.PrepareObjectEx(mySearchId, 0, 0)
+            myObjTypeEx = myObsalin.ObjTypeEx
             ' A type of 254 or more means the entry cannot hold children; the caller gets -1.
-            If myErrorLevel >= 254 Then
+            If myObjTypeEx >= 254 Then
                 myObsalin.SaveObject(2)
-                MsgBox(OL_ErrorCreateIndexX & " " & myDestArray & ". " & OL_ErrorDocumentExists)
+                MsgBox(OL_ErrorCreateIndexX & " " & myDestPath & ". " & OL_ErrorDocumentExists)
                 CreateDestParent = -1
                 Exit Function
             End If
             myObsalin.SaveObject(2)
             ' Same level count the create loop leaves behind, e.g. "\Mail\In" gives 3.
-            myNewId = GetLevels(myDestArray, myDelim)
+            myLevel = GetLevels(myDestPath, myDelim)
         End If
 
         ' Without an own register the destination collapses to one uppercase initial, skipping a
@@ -204,9 +204,9 @@ Partial Public Class Outladdin
             If bDebugMode Then dfile.WriteLine("TmpDest=" + myTmp)
         End If
         If OwnReg = 1 Then
-            myDestArray = myDestArray & myDelim & myObsalinDest 'begin at the bottom mask
+            myDestPath = myDestPath & myDelim & myObsalinDest 'begin at the bottom mask
         End If
-        myDocId = myObsalin.LookupIndex(myDestArray)
+        myDocId = myObsalin.LookupIndex(myDestPath)
         If myDocId < 1 Then 'doc not found
             If bDebugMode Then dfile.WriteLine("NewID < 1, Lookup ContactMask=" & ContactMask)
             myNewMaskNo = myObsalin.LookupMaskName(ContactMask)
@@ -224,7 +224,7 @@ Partial Public Class Outladdin
                 End If
 
             End If
-            myObsalin.PrepareObjectEx(0, myNewId, myNewMaskNo) 'prepare new doc
+            myObsalin.PrepareObjectEx(0, myLevel, myNewMaskNo) 'prepare new doc
             myObsalin.ObjShort = myObsalinDest 'fill fields
             myObsalin.ObjIndex = "#" & mySearchId
             If myObsalin.UpdateObject() < 0 Then ' set new Index LUT Data
@@ -239,13 +239,13 @@ Partial Public Class Outladdin
         Else
             myObsalin.SaveObject(1)
             If bDebugMode Then dfile.WriteLine("Call PrepareObjectEx with ObjId")
-            myErrorLevel = myObsalin.PrepareObjectEx(myDocId, 0, 0)
+            myObjTypeEx = myObsalin.PrepareObjectEx(myDocId, 0, 0)
 
-            myErrorLevel = myObsalin.ObjTypeEx
+            myObjTypeEx = myObsalin.ObjTypeEx
 
-            If myErrorLevel >= 254 Then
+            If myObjTypeEx >= 254 Then
                 myObsalin.SaveObject(2)
-                MsgBox(OL_ErrorCreateIndexX & " " & myDestArray & ". " & OL_ErrorDocumentExists)
+                MsgBox(OL_ErrorCreateIndexX & " " & myDestPath & ". " & OL_ErrorDocumentExists)
                 CreateDestParent = -1
                 Exit Function
             End If

@@ -108,9 +108,9 @@ Partial Public Class Outladdin
         With io
             For i = 1 To .Attachments.Count
                 If i = .Attachments.Count Then
-                    sTemp = sTemp.ToString & .Attachments.Item(i).DisplayName.ToString & vbNewLine
+                    sTemp = sTemp & .Attachments.Item(i).DisplayName.ToString & vbNewLine
                 Else
-                    sTemp = sTemp.ToString & .Attachments.Item(i).DisplayName.ToString & vbNewLine & "                      "
+                    sTemp = sTemp & .Attachments.Item(i).DisplayName.ToString & vbNewLine & "                      "
                 End If
             Next
         End With
